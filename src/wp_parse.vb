@@ -1,0 +1,43 @@
+Module wp_parse
+
+    Public Function parse() As Boolean
+        On Error GoTo L1
+        Dim msg As String
+
+        ' Each heading check reads the next line down, so the cursor must start at the top of the
+        ' document.
+        ms_word.Application.Selection.HomeKey(Unit:=wdStory)
+
+        msg = ""
+
+        If Not parse_hd(101, 0) Then Exit Function
+        If Not parse_hd(102, 1) Then GoTo L1
+        If Not parse_hd(1000, 2) Then GoTo L1
+        If Not parse_hd(1010, 3) Then GoTo L1
+
+        Return True
+L1:
+        Return False
+    End Function
+
+    Public Function parse_hd(ByVal x_no As Short, ByVal i As Short) As Boolean
+        Dim u As Short
+
+        Dim tx1, tx2 As String
+
+        ' ru comes from parse_fn's -we or -wr suffix and picks the language row of expected
+        ' headings.
+        tx1 = hdr(ru, i)
+        tx2 = ms_word.msw_down()
+
+        If ms_word.msw_err Then exc_global(-1) : Exit Function
+        If ms_word.msw_eof Then exc_global(0) : Exit Function
+
+        If tx2 <> tx1 Then exc_strstr(x_no, tx1, tx2) : If exc_stop Then GoTo L0
+
+        Return True
+L0:
+        Return False
+    End Function
+
+End Module
