@@ -48,7 +48,7 @@ Module w32_wait
 
             ret = MsgWaitForMultipleObjects(nObj, hObj, False, Remaining, -1)
 
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
 
         Loop Until ret <> nObj
 

@@ -455,6 +455,55 @@ shut:
     End Sub
 
     '''''''''''''''''''''''''''''''''''''
+    ' Programmatic exceptions - two texts: the heading expected and the one found, or two values
+    Public Sub exc_strstr(ByVal n As Short, ByVal T1 As String, ByVal T2 As String)
+
+        exc_stop = False
+        On Error GoTo warn
+
+        Select Case n
+
+            Case 101, 102, 1000, 1010  ' heading differs: T1 expected, T2 found on the current line
+                tool_dlg4(kwd(ru, k_hd), cErrPch & vbLf & T2 & vbLf & cErrPcx & vbLf & T1, kwd(ru, k_ins), kwd(ru, k_rep), kwd(ru, k_skp), kwd(ru, k_can))
+                Select Case fri
+                    Case 1, 2  ' Insert T1 above the line found, or Replace the line with it
+                        If fri = 1 Then Application.Selection.Collapse(wdCollapseStart)
+                        Dim p As Integer = Application.Selection.Start
+                        Application.Selection.TypeText(T1 & Chr(13))
+                        ' The cursor stays on the line typed, so the next heading check reads the
+                        ' line after it.
+                        Application.Selection.Start = p
+                    Case 3  ' Skip
+                        exc_str(100, T1)
+                    Case Else  ' Cancel, or the dialog failed
+                        exc_str(100, T1)
+                        exc_stop = True
+                End Select
+
+                ' WARNINGS
+
+            Case 31000  ' grants less than 50% of funding (T1 grants, T2 funding)
+                If T1 <> "" Then
+                    wrns.Add(cWrnNgr & " (" & T1 & " / " & T2 & ")")
+                Else
+                    wrns.Add(cWrnNgr)
+                End If
+
+            Case Else : GoTo warn
+        End Select
+
+        Exit Sub
+warn:
+
+        If ru <> 0 Then
+            errs.Add("Неизвестное прерывание #" & n & " - " & T1)
+        Else
+            errs.Add("Unrecognized exception #" & n & " - " & T1)
+        End If
+
+    End Sub
+
+    '''''''''''''''''''''''''''''''''''''
     Public Sub errad(ByVal s As String)
         ' errad, wrnad and infad add text as given. There is no code lookup and no language
         ' choice, so the caller supplies the wording.
