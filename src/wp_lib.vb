@@ -740,7 +740,7 @@ L0:     Return 0
             For i = 0 To vInst
                 If i = 0 Then debt = cLead Else debt = cInst & CStr(i)
                 debt = cErrXgr & debt & cErrXgrt
-                If vInst > 0 Then debt = debt & "-" & CStr(i)
+                If vInst > 0 Then debt = debt & "-" & CStr(i + 1)
                 debt = debt & cErrXgrd
                 ' The DRAVANOR grants per category in the funds table must match the grants table
                 ' of the same institution.
@@ -930,7 +930,7 @@ L0:     Return 0
                 If vInst = 0 Then
                     debt = cErrEmx
                 Else
-                    debt = cErrEmx & "-" & CStr(s)
+                    debt = cErrEmx & "-" & CStr(s + 1)
                 End If
                 For j = 0 To 3
                     If j = 0 Then

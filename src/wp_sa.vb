@@ -164,7 +164,7 @@ Module wp_sa
             ' A separator in the last position leaves no variant and is rejected.
             If l = k Then GoTo L0
 
-            pn = pn.Substring(l, Math.Min(k - l - 1, pn.Length - l))
+            pn = pn.Substring(l, Math.Min(k - l, pn.Length - l))
             k = Len(pn)
 
             ' The variant is one or two characters: first 1 to 9, second a hex digit.

@@ -15,6 +15,30 @@ Friend Module WorkPlan
     Public PartFin As String = "4:,1500,,3000,,2500,,2000;5:,500,,1000,,1000,,1000;11:,,,,1000,,,;13:,,,,,,400,;" &
         "14:,25,,50,,50,,50;16:,,,,800,,,;24:,,,,,,,1000"
 
+    ''' <summary>Saves the plan as 1234-we.docx (1234-wr.docx for ru) in a new folder and starts the
+    ''' program on it.</summary>
+    Function Check(ByVal lines As List(Of String), Optional ByVal ru As Short = 0, Optional ByVal replies() As String = Nothing) As Ui
+        Dim f = Ui.Folder() & If(ru = 0, "/1234-we.docx", "/1234-wr.docx")
+        Save(f, lines)
+        Return Ui.Run(f, If(replies, {}))
+    End Function
+
+    ''' <summary>Replaces the line that reads old.</summary>
+    Sub Change(ByVal lines As List(Of String), ByVal old As String, ByVal [new] As String)
+        Dim i = lines.IndexOf(old)
+        If i < 0 Then Throw New ArgumentException("No line " & old)
+        lines(i) = [new]
+    End Sub
+
+    ''' <summary>The colour index of a cell in the first table after the heading.</summary>
+    Function Shade(ByVal heading As String, ByVal r As Short, ByVal c As Short) As Integer
+        msw_find(-1, heading)
+        ms_word.Application.Selection.GoTo(wdGoToTable)
+        ms_word.Application.Selection.Expand(wdTable)
+        ms_word.Application.Selection.Tables(1).Cell(r, c).Select()
+        Return ms_word.Application.Selection.Cells.Shading.BackgroundPatternColorIndex
+    End Function
+
     Sub Save(ByVal path As String, ByVal lines As IEnumerable(Of String))
         Using d = WordprocessingDocument.Create(path, WordprocessingDocumentType.Document)
             Dim body As New W.Body, t As W.Table = Nothing
