@@ -18,6 +18,18 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Sub RefusesABadNameAFileThatCannotBeOpenedAndNoAnswer()
+        Dim dir = Ui.Folder()
+        File.WriteAllText(dir & "/1234-we.doc", "not a document")
+        Dim path = dir.Replace("/", "\")
+        Assert.Equal({vbLf & "Incorrect file name:" & vbLf & path & "\report.docx" & vbLf & "File name must be N-we.doc or N-wr.doc, where N stands for the project number"},
+                     Ui.Run(dir & "/report.docx").Seen)
+        Assert.Equal({"WP Validator 2.2.1" & vbLf & "File cannot be opened" & vbLf & path & "\1234-we.docx"}, Ui.Run(dir & "/1234-we.docx").Seen)
+        Assert.Equal({"WP Validator 2.2.1" & vbLf & "File cannot be opened" & vbLf & path & "\1234-we.doc"}, Ui.Run(dir & "/1234-we.doc").Seen)
+        Assert.Empty(Ui.Run("").Seen)
+    End Sub
+
+    <Fact>
     Sub CorrectRussianPlanGivesNoErrorsAndNoWarnings()
         Dim dir = Ui.Folder()
         WorkPlan.Save(dir & "/1234-wr.docx", WorkPlan.Lines(1))
