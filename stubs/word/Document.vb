@@ -69,12 +69,14 @@ Public Class Document
 
     Friend ReadOnly Property Text As String
         Get
-            If allText Is Nothing Then Layout()
+            Lay()
             Return allText
         End Get
     End Property
 
-    Private Sub Layout()
+    ''' <summary>Lays out the positions of lines, tables, rows and cells, where a change left them.</summary>
+    Friend Sub Lay()
+        If allText IsNot Nothing Then Return
         Dim sb As New Text.StringBuilder
         lines = New List(Of Line)
         For b = 0 To Blocks.Count - 1
@@ -106,7 +108,7 @@ Public Class Document
 
     ''' <summary>Index of the line that holds position p; past the end, the last line.</summary>
     Friend Function LineAt(ByVal p As Integer) As Integer
-        Dim s = Text
+        Lay()
         For i = 0 To lines.Count - 1
             If p < lines(i).Finish Then Return i
         Next
@@ -114,13 +116,13 @@ Public Class Document
     End Function
 
     Friend Function LineOf(ByVal i As Integer) As Line
-        Dim s = Text
+        Lay()
         Return lines(i)
     End Function
 
     Friend ReadOnly Property LineCount As Integer
         Get
-            Dim s = Text
+            Lay()
             Return lines.Count
         End Get
     End Property

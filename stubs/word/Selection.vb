@@ -92,7 +92,7 @@ Public Class Selection
     ''' <summary>wdGoToTable: the first cell of the next table after the selection.</summary>
     Public Function [GoTo](Optional ByVal What As Object = WdGoToItem.wdGoToTable) As Object
         If CInt(What) <> WdGoToItem.wdGoToTable Then Throw New NotSupportedException("GoTo(" & What & ") is not kept by the stand-in")
-        Dim x = doc.Text
+        doc.Lay()
         For Each b In doc.Blocks
             Dim t = TryCast(b, Table)
             If t IsNot Nothing AndAlso t.Start > s Then

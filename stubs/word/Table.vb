@@ -77,7 +77,7 @@ Public Class Row
     End Sub
 
     Public Sub [Select]()
-        Dim x = Table.Doc.Text
+        Table.Doc.Lay()
         Table.Doc.Selection.SetRange(Start, Finish)
     End Sub
 
@@ -136,7 +136,7 @@ Public Class Cell
     End Property
 
     Public Sub [Select]()
-        Dim x = Row.Table.Doc.Text
+        Row.Table.Doc.Lay()
         Row.Table.Doc.Selection.SetRange(Start, Finish)
     End Sub
 End Class
