@@ -36,6 +36,11 @@ Public Class Selection
         End Set
     End Property
 
+    ''' <summary>Whether the part from start to finish holds the selection, or the insertion point.</summary>
+    Private Function Touches(ByVal start As Integer, ByVal finish As Integer) As Boolean
+        Return start < Math.Max(e, s + 1) AndAlso finish > s
+    End Function
+
     Public ReadOnly Property Text As String
         Get
             Return doc.Text.Substring(s, e - s)
@@ -112,7 +117,7 @@ Public Class Selection
                 If t Is Nothing Then Return -1
                 Dim rows = 0, cols = 0
                 For Each r In t.RowList
-                    If r.Start < Math.Max(e, s + 1) AndAlso r.Finish > s Then
+                    If Touches(r.Start, r.Finish) Then
                         rows += 1
                         cols = Math.Max(cols, r.CellList.Count)
                     End If
@@ -140,7 +145,7 @@ Public Class Selection
             Dim t = Tables(1), l As New List(Of Cell)
             For Each r In t.RowList
                 For Each c In r.CellList
-                    If c.Start < Math.Max(e, s + 1) AndAlso c.Finish > s Then l.Add(c)
+                    If Touches(c.Start, c.Finish) Then l.Add(c)
                 Next
             Next
             Return New Cells(l)
@@ -172,7 +177,7 @@ Public Class Selection
     Public Function InsertRowsBelow(Optional ByVal NumRows As Object = 1) As Object
         Dim t = Tables(1), last = 0
         For i = 0 To t.RowList.Count - 1
-            If t.RowList(i).Start < Math.Max(e, s + 1) AndAlso t.RowList(i).Finish > s Then last = i
+            If Touches(t.RowList(i).Start, t.RowList(i).Finish) Then last = i
         Next
         For k = 1 To CInt(NumRows)
             Dim r As New Row(t)
