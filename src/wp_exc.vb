@@ -185,6 +185,7 @@ shut:
         ' m is reused: from here it holds the cell marker for row r, column c, and that marker is
         ' what the function returns.
         m = ms_word.msw_markc(r, c, 7)
+        exc_cell = m
 
         Select Case n
 

@@ -593,8 +593,8 @@ L0:     x1 = x1 + s1
                 ' within vQuarters, and the start cannot be zero.
                 If j1 >= t Or j1 > vQuarters Or t > vQuarters Or j1 = 0 Or t < 0 Then GoTo L1
                 For j = j1 To t
-                    ' A quarter already covered by an earlier range makes the whole string
-                    ' invalid.
+                    ' A quarter already covered by an earlier range or entry makes the whole
+                    ' string invalid.
                     If q(CType(j, Integer)) = True Then GoTo L1
                     q(CType(j, Integer)) = True
                 Next j
@@ -604,6 +604,7 @@ L0:     x1 = x1 + s1
                 i = j1 + 1
                 j1 = Trim(X1)
                 If j1 > vQuarters Or j1 = 0 Then GoTo L1
+                If q(CType(j1, Integer)) = True Then GoTo L1
                 q(CType(j1, Integer)) = True
                 cnt = CType(cnt + 1, Short)
             End If

@@ -71,12 +71,14 @@ Module wp_sa
         pn = pn.ToUpper
         f = pn.Substring(0, Math.Min(3, pn.Length))
         k = Len(pn)
+        ' B- is the one two-character prefix.
+        If f.StartsWith("B-") Then f = "B-"
 
         Select Case f
             Case "AM-"
                 pn = pn.Substring(3, Math.Min(k - 3, pn.Length - 3))
             Case "B-"
-                pn = pn.Substring(3, Math.Min(k - 3, pn.Length - 3))
+                pn = pn.Substring(2, Math.Min(k - 2, pn.Length - 2))
             Case "GE-"
                 pn = pn.Substring(3, Math.Min(k - 3, pn.Length - 3))
             Case "KZ-"

@@ -16,6 +16,8 @@ Public Class RulesTests
             Assert.Equal("KZ-1234.5", prjno)
             Assert.True(parse_fn("1234.1F-we.doc"))
             Assert.Equal("1234.1F", prjno)
+            Assert.True(parse_fn("B-1234-we.doc"))
+            Assert.Equal("B-1234", prjno)
             Assert.True(parse_fn("TI-123-we.doc"))
             Assert.Equal({True, False, False}, {pgm, chk_part, chk_cat1})
             For Each bad In {"KZ-1234.A-we.doc", "1234.123-we.doc", "KZ-5000-we.doc", "123.5-we.doc", "TI-1234-we.doc", "1234-wx.doc", "report.docx", "1234-we.txt"}
@@ -33,8 +35,7 @@ Public Class RulesTests
         Assert.Equal(5, get_qts("1-4,6", q))
         Assert.Equal({True, True, False, True}, {q(4), q(6), q(5), q(1)})
         Assert.Equal(2, get_qts("10–11", q))
-        Assert.Equal(5, get_qts("1-4,3", q))
-        For Each bad In {"1-4,3-5", "3-3", "0", "12", "9-12", "", "a"}
+        For Each bad In {"1-4,3-5", "1-4,3", "3-3", "0", "12", "9-12", "", "a"}
             Assert.Equal(-1, get_qts(bad, q))
         Next
     End Sub
@@ -106,6 +107,8 @@ Public Class RulesTests
         Assert.Equal({42, -1}, {msw_intc(2, 3), msw_intc(2, 1)})
         Assert.Equal(" row (1 234,50) column (c)", msw_markc(2, 3, 6))
         Assert.Equal(6, ms_word.Application.Selection.Cells.Shading.BackgroundPatternColorIndex)
+        init_const(False) : exc_init(0)
+        Assert.Equal(" row (1 234,50) column (a)", exc_cell(20714, -1, "", 2, 1))
         msw_close()
         Assert.Null(ms_word.Application)
     End Sub
