@@ -1015,7 +1015,7 @@ L0:     Return 0
                         y = vXtbl(i + 1).Total.inst.Trav.Total + vXtbl(i + 1).Total.DRAVANOR.Trav.Total
                         v = vXtot(i + 1).Total
                         u = vXoh(i + 1)
-                        mp = (v - X - y) * 0.03 : ml = (v - X - y - u) * 0.1
+                        mp = (v - X - y - u) * 0.03 : ml = (v - X - y - u) * 0.1
                         If u < mp Then
                             infad(cWrnNoi & debt & " " & cWrnNol)
                         ElseIf u > ml Then
@@ -1381,12 +1381,12 @@ L0:     Return 0
         End If
         sx = msw_txtc(i, 2)
         If sx = "" Then
-            d = d + msw_markc(i, 1, 6) : f = 0
+            d = d + msw_markc(i, 2, 6) : f = 0
         ElseIf sx = "5.1" Or sx = "5.2" Or sx = "5.3" Or sx = "5.4" Or sx = "5.5" Then
             sx = Mid$(sx, 3) : itm.x = sx
             GoTo L0
         Else
-            d = d + msw_markc(i, 1, 6) : f = 0
+            d = d + msw_markc(i, 2, 6) : f = 0
         End If
 L0:     itm.Qty = msw_dblc(i, 5)
         If itm.Qty < 0 Then d = d + msw_markc(i, 5, 6)

@@ -309,7 +309,7 @@ not_found:
 
             '*проверка наличия человеко-дней (Person Days (Sum))
             If subt_no < 0 Then
-              colend = colend & msw_markc(i, j, 6)
+              colend = colend & msw_markc(i, 1, 6)
               str_no = 0
             Else
               acc = 0
