@@ -83,21 +83,21 @@ Module wp_exc
 
             ' ERRORS
 
-            Case -1     ' unknown error
+            Case WP_ERR     ' unknown error
                 If ru <> 0 Then
                     errs.Add("Неизвестная ошибка - дальнейшая проверка невозможна")
                 Else
                     errs.Add("Unknown error - further validation impossible")
                 End If
 
-            Case 0      ' unexpected EOF
+            Case WP_EOF      ' unexpected EOF
                 If ru <> 0 Then
                     errs.Add("Неожиданный конец файла - дальнейшая проверка невозможна")
                 Else
                     errs.Add("Unexpected end of file - further validation impossible")
                 End If
 
-            Case 30000  ' Project duration above 60 months
+            Case WP_ISTC_DURHI  ' Project duration above 60 months
                 If ru <> 0 Then
                     errs.Add("Продолжительность проекта превышает 60 месяцев - автоматическая проверка невозможна")
                 Else
@@ -108,21 +108,21 @@ Module wp_exc
 
                 ' WARNINGS
 
-            Case 31006       ' excessive travel costs
+            Case WP_ISTC_TRVHI       ' excessive travel costs
                 If ru <> 0 Then
                     wrns.Add("Расходы на командировки превышают 15% полной стоимости проекта")
                 Else
                     wrns.Add("Travel expenditures exceed 15% of the total project cost")
                 End If
 
-            Case 31007       ' excessive number of days
+            Case WP_ISTC_C4HI       ' excessive number of days
                 If ru <> 0 Then
                     wrns.Add("Число дней по IV категории превышает 10% полных трудозатрат")
                 Else
                     wrns.Add("Category IV days exceed 10% of the total project effort")
                 End If
 
-            Case 31008       ' excessive grants
+            Case WP_ISTC_C4GRHI       ' excessive grants
                 If ru <> 0 Then
                     wrns.Add("Гранты по IV категории превышают 10% полной суммы грантов")
                 Else
@@ -130,7 +130,7 @@ Module wp_exc
                 End If
 
             ' Listed among the warnings, but this message goes to errs.
-            Case 31009 ' no categroy I personnel
+            Case WP_ISTC_NOC1 ' no categroy I personnel
                 If ru <> 0 Then
                     errs.Add("Нет персонала I категории")
                 Else
@@ -191,35 +191,35 @@ shut:
 
             ' WARNINGS
 
-            Case 20714  ' DAY - cell must conatin int or half-int 
+            Case WP_TECH_DAYSFLOAT  ' DAY - cell must conatin int or half-int 
                 If ru <> 0 Then
                     wrns.Add("Технический календарный план: Число дней должно быть целым или полуцелым в ячейке" & m)
                 Else
                     wrns.Add("Technical Schedule: the number of days must be integer or half-integer in cell" & m)
                 End If
 
-            Case 20804 ' rate must be integer
+            Case WP_PERS_BADRATE ' rate must be integer
                 If ru <> 0 Then
                     wrns.Add(s & "Дневная ставка должна быть целой в ячейке" & m)
                 Else
                     wrns.Add(s & "Daily rate must be integer in cell" & m)
                 End If
 
-            Case 20805 ' rate too big
+            Case WP_PERS_RATEHI ' rate too big
                 If ru <> 0 Then
                     wrns.Add(s & "Дневная ставка больше $35 в ячейке" & m)
                 Else
                     wrns.Add(s & "Daily rate greater than $35 in cell" & m)
                 End If
 
-            Case 20806 ' rate too small
+            Case WP_PERS_RATELO ' rate too small
                 If ru <> 0 Then
                     wrns.Add(s & "Дневная ставка меньше $10 в ячейке" & m)
                 Else
                     wrns.Add(s & "Daily rate below $10 in cell" & m)
                 End If
 
-            Case 20809 ' more than 250 days per person per year
+            Case WP_PERS_DAYSHI ' more than 250 days per person per year
                 If ru <> 0 Then
                     wrns.Add(s & "Уровень занятости больше 250 в год в ячейке" & m)
                 Else
@@ -227,53 +227,53 @@ shut:
                 End If
 
 
-            Case 20814  ' number of days must be integer?
+            Case WP_PERS_DAYSFLOAT  ' number of days must be integer?
                 If ru <> 0 Then
                     wrns.Add(s & "Число дней должно быть целым или полуцелым в ячейке" & m)
                 Else
                     wrns.Add(s & "The number of days must be integer or half-integer in cell" & m)
                 End If
 
-            ' 20815 and 20816 concern the whole table, so they go to infs with the prefix but no
-            ' cell marker.
-            Case 20815  ' table must be empty
+            ' WP_PERS_EMPTY and WP_PERS_NULL concern the whole table, so they go to infs with the
+            ' prefix but no cell marker.
+            Case WP_PERS_EMPTY  ' table must be empty
                 If ru <> 0 Then
                     infs.Add(s & "Рекомендуется убрать пустую таблицу")
                 Else
                     infs.Add(s & "Empty table should rather be omitted")
                 End If
 
-            Case 20816  ' "NONE" must stand insteat of the table, not within it
+            Case WP_PERS_NULL  ' "NONE" must stand insteat of the table, not within it
                 If ru <> 0 Then
                     infs.Add(s & "Отсутствие персонала указывается словом ""Нет"" вместо а не внутри таблицы")
                 Else
                     infs.Add(s & "The keyword ""None"" should stand instead of the table rather than inside it")
                 End If
 
-            ' 20817 to 20820 are recorded as errors even though they sit under the WARNINGS
-            ' heading.
-            Case 20817 ' empty Name
+            ' WP_PERS_NAME to WP_PERS_NOWPN are recorded as errors even though they sit under the
+            ' WARNINGS heading.
+            Case WP_PERS_NAME ' empty Name
                 If ru <> 0 Then
                     errs.Add(s & "Имя не не должо быть пустым в ячейке" & m)
                 Else
                     errs.Add(s & "Name must not be empty in cell" & m)
                 End If
 
-            Case 20818 ' empty Role in project
+            Case WP_PERS_FUNC ' empty Role in project
                 If ru <> 0 Then
                     errs.Add(s & "Не указана роль в проекте в ячейке" & m)
                 Else
                     errs.Add(s & "Function in project is missing in cell" & m)
                 End If
 
-            Case 20819 ' incorrect weapon expertise code
+            Case WP_PERS_WPN ' incorrect weapon expertise code
                 If ru <> 0 Then
                     errs.Add(s & "Неправильный код оружейной деятельности в ячейке" & m)
                 Else
                     errs.Add(s & "Incorrect weapon expertise code in cell" & m)
                 End If
 
-            Case 20820 ' empty weapon expertise code
+            Case WP_PERS_NOWPN ' empty weapon expertise code
                 If ru <> 0 Then
                     errs.Add(s & "Не указан код оружейной деятельности в ячейке" & m)
                 Else
@@ -324,7 +324,7 @@ shut:
 
             ' INFO
 
-            Case 20821    ' Table không có
+            Case WP_PERS_NOTC    ' Table không có
                 If ru <> 0 Then
                     infs.Add(s & ": Заголовок без таблицы (" & T & ")")
                 Else
@@ -333,14 +333,14 @@ shut:
 
                 ' ERRORS
 
-            Case 21090    ' Missing cATV_SUM
+            Case WP_EMO_NOSUM    ' Missing cATV_SUM
                 If ru <> 0 Then
                     errs.Add("Не задана оценочная стоимость - Таблица " & T & ", " & s)
                 Else
                     errs.Add("Missing Subtotal - Table " & T & ", " & s)
                 End If
 
-            Case 21092 ' no such institute
+            Case WP_EMO_XINST ' no such institute
                 If ru <> 0 Then
                     errs.Add("Таблица " & T & ": Институт отсутствует в проекте: " & s)
                 Else
@@ -348,14 +348,14 @@ shut:
                 End If
 
 
-            Case 31010  ' no bank fees
+            Case WP_ISTC_NOBF  ' no bank fees
                 If ru <> 0 Then
                     wrns.Add("Нет банковских сборов: " & s)
                 Else
                     wrns.Add("No bank fees: " & s)
                 End If
 
-            Case 31011  ' insufficient bank fees
+            Case WP_ISTC_BFLO  ' insufficient bank fees
                 If ru <> 0 Then
                     wrns.Add("Банковские сборы меньше 1% от суммы грантов: " & s)
                 Else
@@ -390,7 +390,7 @@ shut:
 
         Select Case n
 
-            Case 100  ' programmatic error (нет заголовка)
+            Case WP_FMT_HD  ' programmatic error (нет заголовка)
                 Dim s As String
                 If ru <> 0 Then
                     s = "Отсутствует заголовок: "
@@ -402,7 +402,7 @@ shut:
 
                 ' WARNINGS
 
-            Case 30001  ' (Project duration is less than %s months)
+            Case WP_ISTC_DURLO  ' (Project duration is less than %s months)
                 If ru <> 0 Then
                     wrns.Add("Продолжительность проекта менее " & T & " месяцев")
                 Else
@@ -411,28 +411,28 @@ shut:
 
                 ' ERRORS
 
-            Case 21091 ' no subtotal - общая оценочная стоимость
+            Case WP_EMO_NOTOT ' no subtotal - общая оценочная стоимость
                 If ru <> 0 Then
                     errs.Add("Нет строки 'Общая оценочная стоимость' - Таблица " & T)
                 Else
                     errs.Add("No table row with 'Estimated TOTAL COST' - Table " & T)
                 End If
 
-            Case 31012  ' PDG overhead is not zero
+            Case WP_ISTC_PDGOH  ' PDG overhead is not zero
                 If ru <> 0 Then
                     errs.Add("PDG не должны иметь накладных расходов (в РП " & T & ")")
                 Else
                     errs.Add("Overhead must be zero for PDG (" & T & " in the WP)")
                 End If
 
-            Case 31013  ' PDG costs are not zero
+            Case WP_ISTC_PDGEQ  ' PDG costs are not zero
                 If ru <> 0 Then
                     errs.Add("PDG не должны иметь расходов на оборудование (в РП " & T & ")")
                 Else
                     errs.Add("Equipment expenses must be zero for PDG (" & T & " in the WP)")
                 End If
 
-            Case 31014  ' incorrect proportion of PDG grants
+            Case WP_ISTC_PDGGR  ' incorrect proportion of PDG grants
                 If ru <> 0 Then
                     errs.Add("Гранты в PDG не должны быть меньше 50% полных расходов (в РП: " & T & ")")
                 Else
@@ -464,7 +464,7 @@ shut:
 
         Select Case n
 
-            Case 101, 102, 1000, 1010  ' heading differs: T1 expected, T2 found on the current line
+            Case WP_FMT_AI, WP_FMT_WP, WP_FMT_I, WP_FMT_PT  ' heading differs: T1 expected, T2 found on the current line
                 tool_dlg4(kwd(ru, k_hd), cErrPch & vbLf & T2 & vbLf & cErrPcx & vbLf & T1, kwd(ru, k_ins), kwd(ru, k_rep), kwd(ru, k_skp), kwd(ru, k_can))
                 Select Case fri
                     Case 1, 2  ' Insert T1 above the line found, or Replace the line with it
@@ -475,15 +475,15 @@ shut:
                         ' line after it.
                         Application.Selection.Start = p
                     Case 3  ' Skip
-                        exc_str(100, T1)
+                        exc_str(WP_FMT_HD, T1)
                     Case Else  ' Cancel, or the dialog failed
-                        exc_str(100, T1)
+                        exc_str(WP_FMT_HD, T1)
                         exc_stop = True
                 End Select
 
                 ' WARNINGS
 
-            Case 31000  ' grants less than 50% of funding (T1 grants, T2 funding)
+            Case WP_ISTC_GRLO  ' grants less than 50% of funding (T1 grants, T2 funding)
                 If T1 <> "" Then
                     wrns.Add(cWrnNgr & " (" & T1 & " / " & T2 & ")")
                 Else

@@ -986,9 +986,9 @@ L0:     Return 0
             ' reported with its value.
             If ptype = "2" Then
                 u = vXoh(0)
-                If u > 0 Then exc_str(31012, CType(u, String))
+                If u > 0 Then exc_str(WP_ISTC_PDGOH, CType(u, String))
                 X = vXtbl(0).Total.inst.Equ.Total + vXtbl(0).Total.DRAVANOR.Equ.Total
-                If X > 0 Then exc_str(31013, CType(X, String))
+                If X > 0 Then exc_str(WP_ISTC_PDGEQ, CType(X, String))
             Else
                 X = vXtbl(0).Total.inst.Equ.Total + vXtbl(0).Total.DRAVANOR.Equ.Total
                 y = vXtbl(0).Total.inst.Trav.Total + vXtbl(0).Total.DRAVANOR.Trav.Total
@@ -1025,31 +1025,31 @@ L0:     Return 0
                 End If
             End If
             If chk_part Then
-                ' Zero grants, and grants below half of vFp - vFm, both raise 31000. For example,
-                ' vFp = 100000 with vFm = 0 needs vGp of at least 50000.
+                ' Zero grants, and grants below half of vFp - vFm, both raise WP_ISTC_GRLO. For
+                ' example, vFp = 100000 with vFm = 0 needs vGp of at least 50000.
                 If vGp = 0.0 Then
-                    exc_strstr(31000, "", "")
+                    exc_strstr(WP_ISTC_GRLO, "", "")
                 ElseIf vGp * 2 < vFp - vFm Then
-                    exc_strstr(31000, CType(vGp, String), CType(vFp - vFm, String))
+                    exc_strstr(WP_ISTC_GRLO, CType(vGp, String), CType(vFp - vFm, String))
                 End If
             End If
             ' Travel across both parts may not exceed 15% of vFp - vFm.
             If vXtbl(0).Total.inst.Trav.Total + vXtbl(0).Total.DRAVANOR.Trav.Total > 0.15 * (vFp - vFm) + 0.005 Then
-                exc_global(31006)
+                exc_global(WP_ISTC_TRVHI)
             End If
             For i = 0 To vInst
                 v = vXtbl(i + 1).Total.inst.Bank + vXtbl(i + 1).Total.DRAVANOR.Bank
                 ' Every institution needs a bank cost of at least 1% of its DRAVANOR grants total.
                 ' For example, grants of 40000 need at least 400.
                 If v < 0.005 Then
-                    exc_inst(31010, i, "")
+                    exc_inst(WP_ISTC_NOBF, i, "")
                 ElseIf v + 0.005 < 0.01 * vXtbl(i + 1).Total.DRAVANOR.Grants.Total Then
-                    exc_inst(31011, i, "")
+                    exc_inst(WP_ISTC_BFLO, i, "")
                 End If
             Next
             ' Category IV grants may be at most one tenth of the DRAVANOR grants total.
             If 10 * vXtbl(0).Total.DRAVANOR.Grants.Cat4 > vXtbl(0).Total.DRAVANOR.Grants.Total + 0.005 Then
-                exc_global(31008)
+                exc_global(WP_ISTC_C4GRHI)
             End If
         End If
         ' --- personnel ---
@@ -1063,9 +1063,9 @@ L0:     Return 0
                     u = u + vPers(i + 1).Cat1
                 End If
             Next
-            If chk_cat1 Then If u < 0.005 Then exc_global(31009)
+            If chk_cat1 Then If u < 0.005 Then exc_global(WP_ISTC_NOC1)
             ' Category IV personnel may not exceed 10% of the personnel total.
-            If 10 * X > v + 0.005 Then exc_global(31007)
+            If 10 * X > v + 0.005 Then exc_global(WP_ISTC_C4HI)
         End If
         ' Both comparisons are Booleans, and True converts to -1 as Short, so the result follows
         ' the -1 / 0 convention of the other checks.

@@ -10,10 +10,10 @@ Module wp_parse
 
         msg = ""
 
-        If Not parse_hd(101, 0) Then Exit Function
-        If Not parse_hd(102, 1) Then GoTo L1
-        If Not parse_hd(1000, 2) Then GoTo L1
-        If Not parse_hd(1010, 3) Then GoTo L1
+        If Not parse_hd(WP_FMT_AI, h_a1) Then Exit Function
+        If Not parse_hd(WP_FMT_WP, h_wp) Then GoTo L1
+        If Not parse_hd(WP_FMT_I, h_1) Then GoTo L1
+        If Not parse_hd(WP_FMT_PT, h_1pt) Then GoTo L1
 
         Return True
 L1:
@@ -30,8 +30,8 @@ L1:
         tx1 = hdr(ru, i)
         tx2 = ms_word.msw_down()
 
-        If ms_word.msw_err Then exc_global(-1) : Exit Function
-        If ms_word.msw_eof Then exc_global(0) : Exit Function
+        If ms_word.msw_err Then exc_global(WP_ERR) : Exit Function
+        If ms_word.msw_eof Then exc_global(WP_EOF) : Exit Function
 
         If tx2 <> tx1 Then exc_strstr(x_no, tx1, tx2) : If exc_stop Then GoTo L0
 

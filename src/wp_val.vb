@@ -325,7 +325,7 @@ not_found:
                   ' doubles to 4.6 and is reported. exc_cell does not clear str_no, so this alone
                   ' does not fail the table.
                   If Math.Abs(CShort(dur * 2) - (dur * 2)) > 0.005 Then
-                    exc_cell(20714, -1, "", i, j)
+                    exc_cell(WP_TECH_DAYSFLOAT, -1, "", i, j)
                   End If
                   ' Only Person Days rows feed the column sums; subtask rows are not added to m2.
                   m2(j - 1) = m2(j - 1) + dur
@@ -346,7 +346,7 @@ not_found:
                 str_no = 0
               Else
                 If Math.Abs(CShort(dur * 2) - (dur * 2)) > 0.005 Then
-                  exc_cell(20714, -1, "", i, ncols)
+                  exc_cell(WP_TECH_DAYSFLOAT, -1, "", i, ncols)
                 End If
                 m2(0) = m2(0) + dur
               End If
@@ -372,7 +372,7 @@ not_found:
                 str_no = 0
               Else
                 If Math.Abs(CShort(dur * 2) - (dur * 2)) > 0.005 Then
-                  exc_cell(20714, -1, "", i, ncols)
+                  exc_cell(WP_TECH_DAYSFLOAT, -1, "", i, ncols)
                 End If
                 md(0) = md(0) + dur
               End If
@@ -552,10 +552,10 @@ end_row:
                   sum_err = ""
                   x = msw_down()
                   If x = "" Then
-                    exc_inst(20821, inst, utl_trimx(cPersCat1))
+                    exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat1))
                   Else
                     If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
-                      exc_inst(20821, inst, utl_trimx(cPersCat1))
+                      exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat1))
                     Else
                       With Application.Selection
                         Dim ui As Object = CShort(15)
@@ -572,17 +572,17 @@ end_row:
                         nc = nrows - 1
                         '*Проверяем правильность заполнения ЗАГОЛОВКА таблицы
                         ssub = msw_txtc(2, 1)
-                        ' An empty first body cell, or one starting with kwd(ru, 10), means the
-                        ' table is treated as unfilled. The performer's row counts are reset and
-                        ' no cells are checked.
+                        ' An empty first body cell, or one starting with kwd(ru, k_none), means
+                        ' the table is treated as unfilled. The performer's row counts are reset
+                        ' and no cells are checked.
                         If ssub = "" Then
-                          exc_cell(20815, inst, "I", 2, 1)
+                          exc_cell(WP_PERS_EMPTY, inst, "I", 2, 1)
                           vCnt(inst + 1) = 0
                           vCntw(inst + 1) = 0
                           GoTo cat1_end
                         End If
-                        If Left(LCase(ssub), 4) = kwd(ru, 10) Then
-                          exc_cell(20816, inst, "I", 2, 1)
+                        If Left(LCase(ssub), 4) = kwd(ru, k_none) Then
+                          exc_cell(WP_PERS_NULL, inst, "I", 2, 1)
                           vCnt(inst + 1) = 0
                           vCntw(inst + 1) = 0
                           GoTo cat1_end
@@ -599,7 +599,7 @@ end_row:
                           '*Проверяем наличие названия строки
                           ssub = msw_txtc(ii, 1)
                           If ssub = "" Then
-                            exc_cell(20817, inst, "I", ii, 1)
+                            exc_cell(WP_PERS_NAME, inst, "I", ii, 1)
                             row_err = row_err & msw_markc(ii, 1, 6)
                             str_no = 0
                           End If
@@ -607,7 +607,7 @@ end_row:
                           '*Проверяем наличие дисциплины строки
                           ssub = msw_txtc(ii, 5)
                           If ssub = "" Then
-                            exc_cell(20818, inst, "I", ii, 5)
+                            exc_cell(WP_PERS_FUNC, inst, "I", ii, 5)
                             row_err = row_err & msw_markc(ii, 5, 6)
                             str_no = 0
                           End If
@@ -615,7 +615,7 @@ end_row:
                           '*проверяем ROLE
                           ssub = msw_txtc(ii, 4)
                           If ssub = "" Then
-                            exc_cell(20820, inst, "I", ii, 4)
+                            exc_cell(WP_PERS_NOWPN, inst, "I", ii, 4)
                             row_err = row_err & msw_markc(ii, 4, 6)
                             str_no = 0
                           Else
@@ -633,7 +633,7 @@ end_row:
                               ' The spaces around each code make InStr match whole tokens only, so
                               ' "1" matches " 1 " but not the "1" inside " 1.1 ".
                               If InStr(" 1.1 1.2 1.3 1.4 2.1 2.2 2.3 2.4 3.1 3.2 3.3 3.4 4.1 4.2 4.3 4.4 4.5 4.6 4.7 4.8 4.9 5.1 5.2 1 2 3 4 5 ", " " & ab & " ") = 0 Then
-                                exc_cell(20819, inst, "I", ii, 4)
+                                exc_cell(WP_PERS_WPN, inst, "I", ii, 4)
                                 row_err = row_err & msw_markc(ii, 4, 6)
                                 str_no = 0
                                 uh = -1
@@ -646,7 +646,7 @@ end_row:
                                   ssub = utl_trimx(bt)
 
                                   If InStr(" 1.1 1.2 1.3 1.4 2.1 2.2 2.3 2.4 3.1 3.2 3.3 3.4 4.1 4.2 4.3 4.4 4.5 4.6 4.7 4.8 4.9 5.1 5.2 1 2 3 4 5 ", " " & ab & " ") = 0 Then
-                                    exc_cell(20819, inst, "I", ii, 4)
+                                    exc_cell(WP_PERS_WPN, inst, "I", ii, 4)
                                     row_err = row_err & msw_markc(ii, 4, 6)
                                     str_no = 0
                                     uh = -1
@@ -659,7 +659,7 @@ end_row:
                             ' code is validated here.
                             If uh >= 0 Then
                               If InStr(" 1.1 1.2 1.3 1.4 2.1 2.2 2.3 2.4 3.1 3.2 3.3 3.4 4.1 4.2 4.3 4.4 4.5 4.6 4.7 4.8 4.9 5.1 5.2 1 2 3 4 5 ", " " & ssub & " ") = 0 Then
-                                exc_cell(20819, inst, "I", ii, 4)
+                                exc_cell(WP_PERS_WPN, inst, "I", ii, 4)
                                 row_err = row_err & msw_markc(ii, 4, 6)
                                 str_no = 0
                               End If
@@ -674,13 +674,13 @@ end_row:
                           Else
                             If chk_part Then
                               If Math.Abs(CShort(ut) - ut) > 0.005 Then
-                                exc_cell(20804, inst, "I", ii, 6)
+                                exc_cell(WP_PERS_BADRATE, inst, "I", ii, 6)
                               End If
                               If (ut + 0.005) < 10 Then
-                                exc_cell(20806, inst, "I", ii, 6)
+                                exc_cell(WP_PERS_RATELO, inst, "I", ii, 6)
                               End If
                               If ptype <> "4" And (ut > 35.005) Then
-                                exc_cell(20805, inst, "I", ii, 6)
+                                exc_cell(WP_PERS_RATEHI, inst, "I", ii, 6)
                               End If
                             End If
                           End If
@@ -692,13 +692,13 @@ end_row:
                             str_no = 0
                           Else
                             If Math.Abs(CShort(pd * 2) - (pd * 2)) > 0.005 Then
-                              exc_cell(20814, inst, "I", ii, 7)
+                              exc_cell(WP_PERS_DAYSFLOAT, inst, "I", ii, 7)
                             End If
                             ' Person-days are converted to a yearly rate over the project length.
                             ' 520 days over 24 months is 260 a year, which exceeds the limit of
                             ' 250 and is reported.
                             If (pd / vDur * 12) > 250.005 Then
-                              exc_cell(20809, inst, "I", ii, 7)
+                              exc_cell(WP_PERS_DAYSHI, inst, "I", ii, 7)
                             End If
                             et1 = et1 + pd
                           End If
@@ -780,10 +780,10 @@ cat1_end:
                   sum_err = ""
                   x = msw_down()
                   If x = "" Then
-                    exc_inst(20821, inst, utl_trimx(cPersCat2))
+                    exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat2))
                   Else
                     If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
-                      exc_inst(20821, inst, utl_trimx(cPersCat2))
+                      exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat2))
                     Else
                       With Application.Selection
                         Dim ui As Object = CShort(15)
@@ -801,11 +801,11 @@ cat1_end:
                         '*Проверяем правильность заполнения ЗАГОЛОВКА таблицы
                         ssub = msw_txtc(2, 1)
                         If ssub = "" Then
-                          exc_cell(20815, inst, "II", 2, 1)
+                          exc_cell(WP_PERS_EMPTY, inst, "II", 2, 1)
                           GoTo cat2_end
                         End If
-                        If Left(LCase(ssub), 4) = kwd(ru, 10) Then
-                          exc_cell(20816, inst, "II", 2, 1)
+                        If Left(LCase(ssub), 4) = kwd(ru, k_none) Then
+                          exc_cell(WP_PERS_NULL, inst, "II", 2, 1)
                           GoTo cat2_end
                         End If
                         vCnt(inst + 1) = vCnt(inst + 1) + (nrows - 2)
@@ -818,7 +818,7 @@ cat1_end:
                           '*Проверяем наличие названия строки
                           ssub = msw_txtc(ii, 1)
                           If ssub = "" Then
-                            exc_cell(20817, inst, "II", ii, 1)
+                            exc_cell(WP_PERS_NAME, inst, "II", ii, 1)
                             row_err = row_err & msw_markc(ii, 1, 6)
                             str_no = 0
                           End If
@@ -826,7 +826,7 @@ cat1_end:
                           '*Проверяем наличие дисциплины строки
                           ssub = msw_txtc(ii, 4)
                           If ssub = "" Then
-                            exc_cell(20818, inst, "II", ii, 4)
+                            exc_cell(WP_PERS_FUNC, inst, "II", ii, 4)
                             row_err = row_err & msw_markc(ii, 4, 6)
                             str_no = 0
                           End If
@@ -838,13 +838,13 @@ cat1_end:
                             str_no = 0
                           Else
                             If Math.Abs(CShort(ut) - ut) > 0.005 Then
-                              exc_cell(20804, inst, "II", ii, 5)
+                              exc_cell(WP_PERS_BADRATE, inst, "II", ii, 5)
                             End If
                             If (ut + 0.005) < 10 Then
-                              exc_cell(20806, inst, "II", ii, 5)
+                              exc_cell(WP_PERS_RATELO, inst, "II", ii, 5)
                             End If
                             If ptype <> "4" And (ut > 35.005) Then
-                              exc_cell(20805, inst, "II", ii, 5)
+                              exc_cell(WP_PERS_RATEHI, inst, "II", ii, 5)
                             End If
                           End If
 
@@ -855,10 +855,10 @@ cat1_end:
                             str_no = 0
                           Else
                             If Math.Abs(CShort(pd * 2) - (pd * 2)) > 0.005 Then
-                              exc_cell(20814, inst, "I", ii, 6)
+                              exc_cell(WP_PERS_DAYSFLOAT, inst, "I", ii, 6)
                             End If
                             If (pd / vDur * 12) > 250.005 Then
-                              exc_cell(20809, inst, "II", ii, 6)
+                              exc_cell(WP_PERS_DAYSHI, inst, "II", ii, 6)
                             End If
                             et1 = et1 + pd
                           End If
@@ -937,10 +937,10 @@ cat2_end:
                 sum_err = ""
                 x = msw_down()
                 If x = "" Then
-                  exc_inst(20821, inst, utl_trimx(cPersCat3))
+                  exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat3))
                 Else
                   If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
-                    exc_inst(20821, inst, utl_trimx(cPersCat3))
+                    exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat3))
                   Else
                     With Application.Selection
                       Dim ui As Object = CShort(15)
@@ -958,11 +958,11 @@ cat2_end:
                       '*Проверяем правильность заполнения ЗАГОЛОВКА таблицы
                       ssub = msw_txtc(2, 1)
                       If ssub = "" Then
-                        exc_cell(20815, inst, "III", 2, 1)
+                        exc_cell(WP_PERS_EMPTY, inst, "III", 2, 1)
                         GoTo cat3_end
                       End If
-                      If Left(LCase(ssub), 4) = kwd(ru, 10) Then
-                        exc_cell(20816, inst, "III", 2, 1)
+                      If Left(LCase(ssub), 4) = kwd(ru, k_none) Then
+                        exc_cell(WP_PERS_NULL, inst, "III", 2, 1)
                         GoTo cat3_end
                       End If
                       vCnt(inst + 1) = vCnt(inst + 1) + (nrows - 2)
@@ -975,7 +975,7 @@ cat2_end:
                         '*Проверяем наличие названия строки
                         ssub = msw_txtc(ii, 1)
                         If ssub = "" Then
-                          exc_cell(20817, inst, "III", ii, 1)
+                          exc_cell(WP_PERS_NAME, inst, "III", ii, 1)
                           row_err = row_err & msw_markc(ii, 1, 6)
                           str_no = 0
                         End If
@@ -983,7 +983,7 @@ cat2_end:
                         '*Проверяем наличие должности строки
                         ssub = msw_txtc(ii, 3)
                         If ssub = "" Then
-                          exc_cell(20818, inst, "III", ii, 3)
+                          exc_cell(WP_PERS_FUNC, inst, "III", ii, 3)
                           row_err = row_err & msw_markc(ii, 3, 6)
                           str_no = 0
                         End If
@@ -995,13 +995,13 @@ cat2_end:
                           str_no = 0
                         Else
                           If Math.Abs(CShort(ut) - ut) > 0.005 Then
-                            exc_cell(20804, inst, "III", ii, 4)
+                            exc_cell(WP_PERS_BADRATE, inst, "III", ii, 4)
                           End If
                           If (ut + 0.005) < 10 Then
-                            exc_cell(20806, inst, "III", ii, 4)
+                            exc_cell(WP_PERS_RATELO, inst, "III", ii, 4)
                           End If
                           If ptype <> "4" And (ut > 35.005) Then
-                            exc_cell(20805, inst, "III", ii, 4)
+                            exc_cell(WP_PERS_RATEHI, inst, "III", ii, 4)
                           End If
                         End If
 
@@ -1012,10 +1012,10 @@ cat2_end:
                           str_no = 0
                         Else
                           If Math.Abs(CShort(pd * 2) - (pd * 2)) > 0.005 Then
-                            exc_cell(20814, inst, "I", ii, 5)
+                            exc_cell(WP_PERS_DAYSFLOAT, inst, "I", ii, 5)
                           End If
                           If (pd / vDur * 12) > 250.005 Then
-                            exc_cell(20809, inst, "III", ii, 5)
+                            exc_cell(WP_PERS_DAYSHI, inst, "III", ii, 5)
                           End If
                           et1 = et1 + pd
                         End If
@@ -1092,10 +1092,10 @@ CategoryIV:
                 sum_err = ""
                 x = msw_down()
                 If x = "" Then
-                  exc_inst(20821, inst, utl_trimx(cPersCat4))
+                  exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat4))
                 Else
                   If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
-                    exc_inst(20821, inst, utl_trimx(cPersCat4))
+                    exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat4))
                   Else
                     With Application.Selection
                       Dim ui As Object = CShort(15)
@@ -1115,11 +1115,11 @@ CategoryIV:
 
                       ssub = msw_txtc(2, ncols)
                       If ssub = "" Then
-                        exc_cell(20815, inst, "IV", 2, ncols)
+                        exc_cell(WP_PERS_EMPTY, inst, "IV", 2, ncols)
                         GoTo cat4_end
                       End If
-                      If Left(LCase(ssub), 4) = kwd(ru, 10) Then
-                        exc_cell(20816, inst, "IV", 2, ncols)
+                      If Left(LCase(ssub), 4) = kwd(ru, k_none) Then
+                        exc_cell(WP_PERS_NULL, inst, "IV", 2, ncols)
                         GoTo cat4_end
                       End If
 
@@ -1132,7 +1132,7 @@ CategoryIV:
                         '*Проверяем наличие названия строки
                         ssub = msw_txtc(ii, ncols)
                         If ssub = "" Then
-                          exc_cell(20818, inst, "IV", ii, ncols)
+                          exc_cell(WP_PERS_FUNC, inst, "IV", ii, ncols)
                           row_err = row_err & msw_markc(ii, ncols, 6)
                           str_no = 0
                         End If
@@ -1158,13 +1158,13 @@ CategoryIV:
                           str_no = 0
                         Else
                           If Math.Abs(CShort(ut) - ut) > 0.005 Then
-                            exc_cell(20804, inst, "IV", ii, 2 + ncols)
+                            exc_cell(WP_PERS_BADRATE, inst, "IV", ii, 2 + ncols)
                           End If
                           If (ut + 0.005) < 10 Then
-                            exc_cell(20806, inst, "IV", ii, 2 + ncols)
+                            exc_cell(WP_PERS_RATELO, inst, "IV", ii, 2 + ncols)
                           End If
                           If ptype <> "4" And (ut > 35.005) Then
-                            exc_cell(20805, inst, "IV", ii, 2 + ncols)
+                            exc_cell(WP_PERS_RATEHI, inst, "IV", ii, 2 + ncols)
                           End If
                         End If
 
@@ -1175,12 +1175,12 @@ CategoryIV:
                           str_no = 0
                         Else
                           If Math.Abs(CShort(pd * 2) - (pd * 2)) > 0.005 Then
-                            exc_cell(20814, inst, "I", ii, 3 + ncols)
+                            exc_cell(WP_PERS_DAYSFLOAT, inst, "I", ii, 3 + ncols)
                           End If
                           ' When a count is given, the yearly limit applies per person. 400 days
                           ' for 2 people over 12 months is 200 a year each and passes.
                           If (pd / rowspn / vDur * 12) > 250.005 Then
-                            exc_cell(20809, inst, "IV", ii, 3 + ncols)
+                            exc_cell(WP_PERS_DAYSHI, inst, "IV", ii, 3 + ncols)
                           End If
                           et1 = et1 + pd
                         End If
@@ -1679,7 +1679,7 @@ empty_row:
                     ' subtotal.
                     If Not errcost And inst >= 0 Then
                       If Sek(inst + 1).Total = 0 Then
-                        exc_inst(21090, inst, sktabl)
+                        exc_inst(WP_EMO_NOSUM, inst, sktabl)
                       End If
                     End If
 
@@ -1687,7 +1687,7 @@ empty_row:
                     ' that group are then marked without further checks until the next valid
                     ' heading.
                     If t > vInst Then
-                      exc_inst(21092, t, sktabl)
+                      exc_inst(WP_EMO_XINST, t, sktabl)
                       rowend = rowend & msw_markc(i, 1, 6)
                       errcost = True
                     Else
@@ -1741,7 +1741,7 @@ empty_row:
                           If Not errcost And inst >= 0 Then
                             If Sek(inst + 1).Total = 0 Then
                               If inst_no > 1 Then
-                                exc_inst(21090, inst, sktabl)
+                                exc_inst(WP_EMO_NOSUM, inst, sktabl)
                               Else
                                 Sek(inst + 1).Total = dana
                               End If
@@ -1819,7 +1819,7 @@ empty_row:
 
                 ' No total row was found in the table.
                 If Not sum_step Then
-                  exc_str(21091, "2")
+                  exc_str(WP_EMO_NOTOT, "2")
                 End If
 
                 '*проверяем на наличие нужного комментария
@@ -1921,12 +1921,12 @@ check_tbr:
 
                     If Not errcost And inst >= 0 Then
                       If Ser(inst + 1).Total = 0 Then
-                        exc_inst(21090, inst, sktabl)
+                        exc_inst(WP_EMO_NOSUM, inst, sktabl)
                       End If
                     End If
 
                     If t > vInst Then
-                      exc_inst(21092, t, sktabl)
+                      exc_inst(WP_EMO_XINST, t, sktabl)
                       rowend = rowend & msw_markc(i, 1, 6)
                       errcost = True
                     Else
@@ -1977,7 +1977,7 @@ check_tbr:
                           If Not errcost And inst >= 0 Then
                             If Ser(inst + 1).Total = 0 Then
                               If inst_no > 1 Then
-                                exc_inst(21090, inst, sktabl)
+                                exc_inst(WP_EMO_NOSUM, inst, sktabl)
                               Else
                                 Ser(inst + 1).Total = dana
                               End If
@@ -2047,7 +2047,7 @@ check_tbr:
                 Loop
 
                 If Not sum_step Then
-                  exc_str(21091, sktabl)
+                  exc_str(WP_EMO_NOTOT, sktabl)
                 End If
 
                 If rowend = "" And sum_err = "" Then GoTo materials
@@ -2154,12 +2154,12 @@ materials:
 
                     If Not errcost And inst >= 0 Then
                       If Smk(inst + 1).Total = 0 Then
-                        exc_inst(21090, inst, sktabl)
+                        exc_inst(WP_EMO_NOSUM, inst, sktabl)
                       End If
                     End If
 
                     If t > vInst Then
-                      exc_inst(21092, t, sktabl)
+                      exc_inst(WP_EMO_XINST, t, sktabl)
                       rowend = rowend & msw_markc(i, 1, 6)
                       errcost = True
                     Else
@@ -2210,7 +2210,7 @@ materials:
                           If Not errcost And inst >= 0 Then
                             If Smk(inst + 1).Total = 0 Then
                               If inst_no > 1 Then
-                                exc_inst(21090, inst, sktabl)
+                                exc_inst(WP_EMO_NOSUM, inst, sktabl)
                               Else
                                 Smk(inst + 1).Total = dana
                               End If
@@ -2271,7 +2271,7 @@ materials:
                 Loop
 
                 If Not sum_step Then
-                  exc_str(21091, sktabl)
+                  exc_str(WP_EMO_NOTOT, sktabl)
                 End If
 
                 '*проверяем на наличие нужного комментария
@@ -2372,12 +2372,12 @@ check_mtr:
 
                     If Not errcost And inst >= 0 Then
                       If Smr(inst + 1).Total = 0 Then
-                        exc_inst(21090, inst, sktabl)
+                        exc_inst(WP_EMO_NOSUM, inst, sktabl)
                       End If
                     End If
 
                     If t > vInst Then
-                      exc_inst(21092, t, sktabl)
+                      exc_inst(WP_EMO_XINST, t, sktabl)
                       rowend = rowend & msw_markc(i, 1, 6)
                       errcost = True
                     Else
@@ -2428,7 +2428,7 @@ check_mtr:
                           If Not errcost And inst >= 0 Then
                             If Smr(inst + 1).Total = 0 Then
                               If inst_no > 1 Then
-                                exc_inst(21090, inst, sktabl)
+                                exc_inst(WP_EMO_NOSUM, inst, sktabl)
                               Else
                                 Smr(inst + 1).Total = dana
                               End If
@@ -2488,7 +2488,7 @@ check_mtr:
                 Loop
 
                 If Not sum_step Then
-                  exc_str(21091, sktabl)
+                  exc_str(WP_EMO_NOTOT, sktabl)
                 End If
 
                 If rowend = "" And sum_err = "" Then GoTo table_itr_4
@@ -2797,7 +2797,7 @@ err1:
                   End If
                   If Not inst < 0 Then
                     If Odk(inst + 1).Total.Total = 0 Then
-                      exc_inst(21090, inst, "4")
+                      exc_inst(WP_EMO_NOSUM, inst, "4")
                     End If
                   End If
 
@@ -2839,7 +2839,7 @@ err1:
                         If Not inst < 0 Then
                           If Odk(inst + 1).Total.Total = 0 Then
                             If subt_no > 1 Then
-                              exc_inst(21090, inst, "4")
+                              exc_inst(WP_EMO_NOSUM, inst, "4")
                             Else
                               Odk(inst + 1).Total.Total = dana
                             End If
@@ -2921,7 +2921,7 @@ err1:
               Loop
 
               If Not value Then
-                exc_str(21091, "4")
+                exc_str(WP_EMO_NOTOT, "4")
               End If
               '*проверяем на наличие нужного комментария
               y = msw_next()
@@ -3013,7 +3013,7 @@ Subcontracts_In_records:
                   End If
                   If Not inst < 0 Then
                     If Odr(inst + 1).Total.Total = 0 Then
-                      exc_inst(21090, inst, "4-1")
+                      exc_inst(WP_EMO_NOSUM, inst, "4-1")
                     End If
                   End If
 
@@ -3055,7 +3055,7 @@ Subcontracts_In_records:
                         If Not inst < 0 Then
                           If Odr(inst + 1).Total.Total = 0 Then
                             If subt_no > 1 Then
-                              exc_inst(21090, inst, "4-1")
+                              exc_inst(WP_EMO_NOSUM, inst, "4-1")
                             Else
                               Odr(inst + 1).Total.Total = dana
                             End If
@@ -3135,7 +3135,7 @@ Subcontracts_In_records:
               Loop
 
               If Not value Then
-                exc_str(21091, "4-1")
+                exc_str(WP_EMO_NOTOT, "4-1")
               End If
 
               If errcost = "" And sum_err = "" Then GoTo odc_done
