@@ -27,9 +27,9 @@ Module wp_exc
     Public Const eps As Double = 0.005                  ' allowed fractional discrepancy
 
     ' keys
-    Private Const CLR_BAD As Short = 6   ' цвет ошибки
-    Private Const CLR_SUM As Short = 11  ' цвет неизвестной ошибки
-    Private Const CLR_INF As Short = 7   ' цвет предупреждения
+    Public Const CLR_BAD As Short = 6   ' цвет ошибки
+    Public Const CLR_SUM As Short = 11  ' цвет неизвестной ошибки
+    Public Const CLR_INF As Short = 7   ' цвет предупреждения
     Public Const cBad As Short = 6   ' столбец ошибок
     ''' <summary>
     ''' erfl is declared with upper bound cSum - 1, so it holds indices 0 to 10.
@@ -184,7 +184,7 @@ shut:
 
         ' m is reused: from here it holds the cell marker for row r, column c, and that marker is
         ' what the function returns.
-        m = ms_word.msw_markc(r, c, 7)
+        m = ms_word.msw_markc(r, c, CLR_INF)
         exc_cell = m
 
         Select Case n

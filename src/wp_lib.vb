@@ -330,9 +330,9 @@ Module wp_lib
     End Sub
 
     ''' <summary>
-    ''' Reads column c of the funds table, rows 4 to 27, into p. Invalid or refused cells get mark
-    ''' kind 6 and are added to x1. Group sums that differ from their total row by more than 0.005
-    ''' get mark kind 11 and are added to x2. Returns -1 when nothing was marked, otherwise 0.
+    ''' Reads column c of the funds table, rows 4 to 27, into p. Invalid or refused cells are marked
+    ''' CLR_BAD and added to x1. Group sums that differ from their total row by more than 0.005 are
+    ''' marked CLR_SUM and added to x2. Returns -1 when nothing was marked, otherwise 0.
     ''' </summary>
     Public Function get_prof(ByRef p As wp_lib.Profile, ByRef h As Double, ByRef c As Short, ByRef x1 As String, ByRef x2 As String) As Short
         '*  input:  p = profile
@@ -360,9 +360,9 @@ Module wp_lib
         s1 = "" : s2 = "" : Xacc = CShort(0) : Sum = CShort(0)
         v = msw_dblc(4, c)
         If v < 0 Then
-            s1 = msw_markc(4, c, 6)
+            s1 = msw_markc(4, c, CLR_BAD)
         ElseIf ch And v > 0 Then
-            s1 = msw_markc(4, c, 6)
+            s1 = msw_markc(4, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Grants.Cat1 = v
@@ -370,9 +370,9 @@ Module wp_lib
 
         v = msw_dblc(5, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(5, c, 6)
+            s1 = s1 + msw_markc(5, c, CLR_BAD)
         ElseIf ch And v > 0 Then
-            s1 = s1 + msw_markc(5, c, 6)
+            s1 = s1 + msw_markc(5, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Grants.Cat2 = v
@@ -380,9 +380,9 @@ Module wp_lib
 
         v = msw_dblc(6, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(6, c, 6)
+            s1 = s1 + msw_markc(6, c, CLR_BAD)
         ElseIf ch And v > 0 Then
-            s1 = s1 + msw_markc(6, c, 6)
+            s1 = s1 + msw_markc(6, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Grants.Cat3 = v
@@ -390,9 +390,9 @@ Module wp_lib
 
         v = msw_dblc(7, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(7, c, 6)
+            s1 = s1 + msw_markc(7, c, CLR_BAD)
         ElseIf ch And v > 0 Then
-            s1 = s1 + msw_markc(7, c, 6)
+            s1 = s1 + msw_markc(7, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Grants.Cat4 = v
@@ -400,42 +400,42 @@ Module wp_lib
 
         v = msw_dblc(8, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(8, c, 6)
+            s1 = s1 + msw_markc(8, c, CLR_BAD)
         ElseIf ch And v > 0 Then
-            s1 = s1 + msw_markc(8, c, 6)
+            s1 = s1 + msw_markc(8, c, CLR_BAD)
         Else
             p.Grants.Total = v
             Xacc = Xacc + v
-            If Math.Abs(v - Sum) > 0.005 Then s2 = msw_markc(8, c, 11)
+            If Math.Abs(v - Sum) > 0.005 Then s2 = msw_markc(8, c, CLR_SUM)
         End If
         Sum = CShort(0)
 
         v = msw_dblc(10, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(10, c, 6)
+            s1 = s1 + msw_markc(10, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Equ.Cap = v
         End If
         v = msw_dblc(11, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(11, c, 6)
+            s1 = s1 + msw_markc(11, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Equ.Noncap = v
         End If
         v = msw_dblc(12, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(12, c, 6)
+            s1 = s1 + msw_markc(12, c, CLR_BAD)
         Else
             p.Equ.Total = v
             Xacc = Xacc + v
-            If Math.Abs(v - Sum) > 0.005 Then s2 = s2 + msw_markc(12, c, 11)
+            If Math.Abs(v - Sum) > 0.005 Then s2 = s2 + msw_markc(12, c, CLR_SUM)
         End If
 
         v = msw_dblc(13, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(13, c, 6)
+            s1 = s1 + msw_markc(13, c, CLR_BAD)
         Else
             p.Mat = v
             Xacc = Xacc + v
@@ -443,7 +443,7 @@ Module wp_lib
 
         v = msw_dblc(14, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(14, c, 6)
+            s1 = s1 + msw_markc(14, c, CLR_BAD)
         Else
             p.Bank = v
             Xacc = Xacc + v
@@ -453,64 +453,64 @@ Module wp_lib
 
         v = msw_dblc(16, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(16, c, 6)
+            s1 = s1 + msw_markc(16, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Odc.Terg = v
         End If
         v = msw_dblc(17, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(17, c, 6)
+            s1 = s1 + msw_markc(17, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Odc.Comm = v
         End If
         v = msw_dblc(18, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(18, c, 6)
+            s1 = s1 + msw_markc(18, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Odc.Subs = v
         End If
         v = msw_dblc(19, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(19, c, 6)
+            s1 = s1 + msw_markc(19, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Odc.Logs = v
         End If
         v = msw_dblc(20, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(20, c, 6)
+            s1 = s1 + msw_markc(20, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Odc.Other = v
         End If
         v = msw_dblc(21, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(21, c, 6)
+            s1 = s1 + msw_markc(21, c, CLR_BAD)
         Else
             p.Odc.Total = v
             Xacc = Xacc + v
-            If Math.Abs(v - Sum) > 0.005 Then s2 = s2 + msw_markc(21, c, 11)
+            If Math.Abs(v - Sum) > 0.005 Then s2 = s2 + msw_markc(21, c, CLR_SUM)
         End If
         Sum = CShort(0)
 
         v = msw_dblc(23, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(23, c, 6)
+            s1 = s1 + msw_markc(23, c, CLR_BAD)
         ElseIf v > 0 And ((pgm And vPar = 0) And ch Or Not pgm And Not ch) Then
-            s1 = s1 + msw_markc(23, c, 6)
+            s1 = s1 + msw_markc(23, c, CLR_BAD)
         Else
             Sum = Sum + v
             p.Trav.Cis = v
         End If
         v = msw_dblc(24, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(24, c, 6)
+            s1 = s1 + msw_markc(24, c, CLR_BAD)
         Else
             If v > 0 And ch Then
-                s1 = s1 + msw_markc(24, c, 6)
+                s1 = s1 + msw_markc(24, c, CLR_BAD)
             Else
                 Sum = Sum + v
                 p.Trav.nonCis = v
@@ -518,30 +518,30 @@ Module wp_lib
         End If
         v = msw_dblc(25, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(25, c, 6)
+            s1 = s1 + msw_markc(25, c, CLR_BAD)
         Else
             p.Trav.Total = v
             Xacc = Xacc + v
-            If Math.Abs(v - Sum) > 0.005 Then s2 = s2 + msw_markc(25, c, 11)
+            If Math.Abs(v - Sum) > 0.005 Then s2 = s2 + msw_markc(25, c, CLR_SUM)
         End If
         v = msw_dblc(26, c)
         If cj Then
             If v < 0 Then
-                s1 = s1 + msw_markc(26, c, 6)
+                s1 = s1 + msw_markc(26, c, CLR_BAD)
             Else
                 h = v
                 Xacc = Xacc + v
             End If
         ElseIf v > 0 Then
-            s1 = s1 + msw_markc(26, c, 6)
+            s1 = s1 + msw_markc(26, c, CLR_BAD)
         End If
         v = msw_dblc(27, c)
         If v < 0 Then
-            s1 = s1 + msw_markc(27, c, 6)
+            s1 = s1 + msw_markc(27, c, CLR_BAD)
         Else
             ' The grand total is compared with the group totals already read, not with the single
             ' category rows.
-            If Math.Abs(v - Xacc) > 0.005 Then s2 = s2 + msw_markc(27, c, 11)
+            If Math.Abs(v - Xacc) > 0.005 Then s2 = s2 + msw_markc(27, c, CLR_SUM)
             p.Total = v
         End If
 
@@ -626,7 +626,7 @@ L1:     Return CType(-1, Short)
         d = "" : s = "" : f = -1
         itm.n = msw_intc(i, 1)
         If itm.n <= 0 Then
-            d = d + msw_markc(i, 1, 6) : f = 0
+            d = d + msw_markc(i, 1, CLR_BAD) : f = 0
         End If
         sx = msw_txtc(i, 2)
         If sx = "" Then
@@ -634,24 +634,24 @@ L1:     Return CType(-1, Short)
         ElseIf sx = "X" Or sx = "x" Or sx = "Х" Or sx = "х" Then
             itm.x = -1
         Else
-            itm.x = 0 : d = d + msw_markc(i, 2, 6) : f = 0
+            itm.x = 0 : d = d + msw_markc(i, 2, CLR_BAD) : f = 0
         End If
         ' Quantity is read as a whole number here, whereas get_emi and get_odc accept fractions.
         itm.Qty = msw_lngc(i, 5)
         ' A negative quantity or unit price is marked but does not make the row fatal.
-        If itm.Qty < 0 Then d = d + msw_markc(i, 5, 6)
+        If itm.Qty < 0 Then d = d + msw_markc(i, 5, CLR_BAD)
         itm.Unit = msw_dblc(i, 6)
-        If itm.Unit < 0 Then d = d + msw_markc(i, 6, 6)
+        If itm.Unit < 0 Then d = d + msw_markc(i, 6, CLR_BAD)
         itm.Total = msw_dblc(i, 7)
         If itm.Total < 0 Then
-            d = d + msw_markc(i, 7, 6) : f = 0
+            d = d + msw_markc(i, 7, CLR_BAD) : f = 0
         ElseIf itm.Unit > 0 And itm.Qty > 0 Then
             xu = Math.Abs(itm.Qty * itm.Unit - itm.Total)
-            If xu > 0.005 Then s = s + msw_markc(i, 7, 11)
+            If xu > 0.005 Then s = s + msw_markc(i, 7, CLR_SUM)
         End If
         sx = msw_txtc(i, 4)
         cnt = get_qts(sx, itm.Qtr)
-        If cnt < 0 Then d = d + msw_markc(i, 4, 6) : f = 0
+        If cnt < 0 Then d = d + msw_markc(i, 4, CLR_BAD) : f = 0
         x1 = x1 + d : x2 = x2 + s
         ' A positive return is the number of quarters covered; 0 means the row had a fatal mark.
         If f <> 0 Then Return CType(cnt, Short)
@@ -672,7 +672,7 @@ L1:     Return CType(-1, Short)
         d = "" : s = "" : f = -1
         itm.n = msw_intc(i, 1)
         If itm.n <= 0 Then
-            d = d + msw_markc(i, 1, 6) : f = 0
+            d = d + msw_markc(i, 1, CLR_BAD) : f = 0
         End If
         sx = msw_txtc(i, 2)
         If sx = "" Then
@@ -680,22 +680,22 @@ L1:     Return CType(-1, Short)
         ElseIf sx = "X" Or sx = "x" Then
             itm.x = -1
         Else
-            itm.x = 0 : d = d + msw_markc(i, 2, 6) : f = 0
+            itm.x = 0 : d = d + msw_markc(i, 2, CLR_BAD) : f = 0
         End If
         itm.Qty = msw_dblc(i, 5)
-        If itm.Qty < 0 Then d = d + msw_markc(i, 5, 6)
+        If itm.Qty < 0 Then d = d + msw_markc(i, 5, CLR_BAD)
         itm.Unit = msw_dblc(i, 6)
-        If itm.Unit < 0 Then d = d + msw_markc(i, 6, 6)
+        If itm.Unit < 0 Then d = d + msw_markc(i, 6, CLR_BAD)
         itm.Total = msw_dblc(i, 7)
         If itm.Total < 0 Then
-            d = d + msw_markc(i, 7, 6) : f = 0
+            d = d + msw_markc(i, 7, CLR_BAD) : f = 0
         ElseIf itm.Unit > 0 And itm.Qty > 0 Then
             xu = Math.Abs(itm.Qty * itm.Unit - itm.Total)
-            If xu > 0.005 Then s = s + msw_markc(i, 7, 11)
+            If xu > 0.005 Then s = s + msw_markc(i, 7, CLR_SUM)
         End If
         sx = msw_txtc(i, 4)
         cnt = get_qts(sx, itm.Qtr)
-        If cnt < 0 Then d = d + msw_markc(i, 4, 6) : f = 0
+        If cnt < 0 Then d = d + msw_markc(i, 4, CLR_BAD) : f = 0
         x1 = x1 + d : x2 = x2 + s
         If f <> 0 Then Return CType(cnt, Short)
 L0:     Return 0
@@ -1087,46 +1087,46 @@ L0:     Return 0
         ' tot is a column index here: column 4 holds the institution part and column 5 the DRAVANOR
         ' part. No Yr(0) amount may exceed the Yr(1) amount of the same category.
         tot = 4
-        If vXtbl(k + 1).Yr(0).inst.Grants.Cat1 > vXtbl(k + 1).Yr(1).inst.Grants.Cat1 Then s = s & msw_markc(4, tot, 11)
-        If vXtbl(k + 1).Yr(0).inst.Grants.Cat2 > vXtbl(k + 1).Yr(1).inst.Grants.Cat2 Then s = s & msw_markc(5, tot, 11)
-        If vXtbl(k + 1).Yr(0).inst.Grants.Cat3 > vXtbl(k + 1).Yr(1).inst.Grants.Cat3 Then s = s & msw_markc(6, tot, 11)
-        If vXtbl(k + 1).Yr(0).inst.Grants.Cat4 > vXtbl(k + 1).Yr(1).inst.Grants.Cat4 Then s = s & msw_markc(7, tot, 11)
+        If vXtbl(k + 1).Yr(0).inst.Grants.Cat1 > vXtbl(k + 1).Yr(1).inst.Grants.Cat1 Then s = s & msw_markc(4, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).inst.Grants.Cat2 > vXtbl(k + 1).Yr(1).inst.Grants.Cat2 Then s = s & msw_markc(5, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).inst.Grants.Cat3 > vXtbl(k + 1).Yr(1).inst.Grants.Cat3 Then s = s & msw_markc(6, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).inst.Grants.Cat4 > vXtbl(k + 1).Yr(1).inst.Grants.Cat4 Then s = s & msw_markc(7, tot, CLR_SUM)
 
-        If vXtbl(k + 1).Yr(0).inst.Equ.Cap > vXtbl(k + 1).Yr(1).inst.Equ.Cap Then s = s & msw_markc(10, tot, 11)
-        If vXtbl(k + 1).Yr(0).inst.Equ.Noncap > vXtbl(k + 1).Yr(1).inst.Equ.Noncap Then s = s & msw_markc(11, tot, 11)
-        If vXtbl(k + 1).Yr(0).inst.Mat > vXtbl(k + 1).Yr(1).inst.Mat Then s = s & msw_markc(13, tot, 11)
+        If vXtbl(k + 1).Yr(0).inst.Equ.Cap > vXtbl(k + 1).Yr(1).inst.Equ.Cap Then s = s & msw_markc(10, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).inst.Equ.Noncap > vXtbl(k + 1).Yr(1).inst.Equ.Noncap Then s = s & msw_markc(11, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).inst.Mat > vXtbl(k + 1).Yr(1).inst.Mat Then s = s & msw_markc(13, tot, CLR_SUM)
 
-        If vXtbl(k + 1).Yr(0).inst.Bank > vXtbl(k + 1).Yr(1).inst.Bank Then s = s & msw_markc(14, tot, 11)
+        If vXtbl(k + 1).Yr(0).inst.Bank > vXtbl(k + 1).Yr(1).inst.Bank Then s = s & msw_markc(14, tot, CLR_SUM)
 
-        If vXtbl(k + 1).Yr(0).inst.Odc.Terg > vXtbl(k + 1).Yr(1).inst.Odc.Terg Then s = s & msw_markc(16, tot, 11)
-        If vXtbl(k + 1).Yr(0).inst.Odc.Comm > vXtbl(k + 1).Yr(1).inst.Odc.Comm Then s = s & msw_markc(17, tot, 11)
-        If vXtbl(k + 1).Yr(0).inst.Odc.Subs > vXtbl(k + 1).Yr(1).inst.Odc.Subs Then s = s & msw_markc(18, tot, 11)
-        If vXtbl(k + 1).Yr(0).inst.Odc.Logs > vXtbl(k + 1).Yr(1).inst.Odc.Logs Then s = s & msw_markc(19, tot, 11)
-        If vXtbl(k + 1).Yr(0).inst.Odc.Other > vXtbl(k + 1).Yr(1).inst.Odc.Other Then s = s & msw_markc(20, tot, 11)
+        If vXtbl(k + 1).Yr(0).inst.Odc.Terg > vXtbl(k + 1).Yr(1).inst.Odc.Terg Then s = s & msw_markc(16, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).inst.Odc.Comm > vXtbl(k + 1).Yr(1).inst.Odc.Comm Then s = s & msw_markc(17, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).inst.Odc.Subs > vXtbl(k + 1).Yr(1).inst.Odc.Subs Then s = s & msw_markc(18, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).inst.Odc.Logs > vXtbl(k + 1).Yr(1).inst.Odc.Logs Then s = s & msw_markc(19, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).inst.Odc.Other > vXtbl(k + 1).Yr(1).inst.Odc.Other Then s = s & msw_markc(20, tot, CLR_SUM)
 
-        If vXtbl(k + 1).Yr(0).inst.Trav.Cis > vXtbl(k + 1).Yr(1).inst.Trav.Cis Then s = s & msw_markc(23, tot, 11)
-        If vXtbl(k + 1).Yr(0).inst.Trav.nonCis > vXtbl(k + 1).Yr(1).inst.Trav.nonCis Then s = s & msw_markc(24, tot, 11)
+        If vXtbl(k + 1).Yr(0).inst.Trav.Cis > vXtbl(k + 1).Yr(1).inst.Trav.Cis Then s = s & msw_markc(23, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).inst.Trav.nonCis > vXtbl(k + 1).Yr(1).inst.Trav.nonCis Then s = s & msw_markc(24, tot, CLR_SUM)
 
         tot = 5
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Grants.Cat1 > vXtbl(k + 1).Yr(1).DRAVANOR.Grants.Cat1 Then s = s & msw_markc(4, tot, 11)
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Grants.Cat2 > vXtbl(k + 1).Yr(1).DRAVANOR.Grants.Cat2 Then s = s & msw_markc(5, tot, 11)
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Grants.Cat3 > vXtbl(k + 1).Yr(1).DRAVANOR.Grants.Cat3 Then s = s & msw_markc(6, tot, 11)
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Grants.Cat4 > vXtbl(k + 1).Yr(1).DRAVANOR.Grants.Cat4 Then s = s & msw_markc(7, tot, 11)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Grants.Cat1 > vXtbl(k + 1).Yr(1).DRAVANOR.Grants.Cat1 Then s = s & msw_markc(4, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Grants.Cat2 > vXtbl(k + 1).Yr(1).DRAVANOR.Grants.Cat2 Then s = s & msw_markc(5, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Grants.Cat3 > vXtbl(k + 1).Yr(1).DRAVANOR.Grants.Cat3 Then s = s & msw_markc(6, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Grants.Cat4 > vXtbl(k + 1).Yr(1).DRAVANOR.Grants.Cat4 Then s = s & msw_markc(7, tot, CLR_SUM)
 
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Equ.Cap > vXtbl(k + 1).Yr(1).DRAVANOR.Equ.Cap Then s = s & msw_markc(10, tot, 11)
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Equ.Noncap > vXtbl(k + 1).Yr(1).DRAVANOR.Equ.Noncap Then s = s & msw_markc(11, tot, 11)
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Mat > vXtbl(k + 1).Yr(1).DRAVANOR.Mat Then s = s & msw_markc(13, tot, 11)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Equ.Cap > vXtbl(k + 1).Yr(1).DRAVANOR.Equ.Cap Then s = s & msw_markc(10, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Equ.Noncap > vXtbl(k + 1).Yr(1).DRAVANOR.Equ.Noncap Then s = s & msw_markc(11, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Mat > vXtbl(k + 1).Yr(1).DRAVANOR.Mat Then s = s & msw_markc(13, tot, CLR_SUM)
 
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Bank > vXtbl(k + 1).Yr(1).DRAVANOR.Bank Then s = s & msw_markc(14, tot, 11)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Bank > vXtbl(k + 1).Yr(1).DRAVANOR.Bank Then s = s & msw_markc(14, tot, CLR_SUM)
 
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Odc.Terg > vXtbl(k + 1).Yr(1).DRAVANOR.Odc.Terg Then s = s & msw_markc(16, tot, 11)
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Odc.Comm > vXtbl(k + 1).Yr(1).DRAVANOR.Odc.Comm Then s = s & msw_markc(17, tot, 11)
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Odc.Subs > vXtbl(k + 1).Yr(1).DRAVANOR.Odc.Subs Then s = s & msw_markc(18, tot, 11)
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Odc.Logs > vXtbl(k + 1).Yr(1).DRAVANOR.Odc.Logs Then s = s & msw_markc(19, tot, 11)
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Odc.Other > vXtbl(k + 1).Yr(1).DRAVANOR.Odc.Other Then s = s & msw_markc(20, tot, 11)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Odc.Terg > vXtbl(k + 1).Yr(1).DRAVANOR.Odc.Terg Then s = s & msw_markc(16, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Odc.Comm > vXtbl(k + 1).Yr(1).DRAVANOR.Odc.Comm Then s = s & msw_markc(17, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Odc.Subs > vXtbl(k + 1).Yr(1).DRAVANOR.Odc.Subs Then s = s & msw_markc(18, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Odc.Logs > vXtbl(k + 1).Yr(1).DRAVANOR.Odc.Logs Then s = s & msw_markc(19, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Odc.Other > vXtbl(k + 1).Yr(1).DRAVANOR.Odc.Other Then s = s & msw_markc(20, tot, CLR_SUM)
 
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Trav.Cis > vXtbl(k + 1).Yr(1).DRAVANOR.Trav.Cis Then s = s & msw_markc(23, tot, 11)
-        If vXtbl(k + 1).Yr(0).DRAVANOR.Trav.nonCis > vXtbl(k + 1).Yr(1).DRAVANOR.Trav.nonCis Then s = s & msw_markc(24, tot, 11)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Trav.Cis > vXtbl(k + 1).Yr(1).DRAVANOR.Trav.Cis Then s = s & msw_markc(23, tot, CLR_SUM)
+        If vXtbl(k + 1).Yr(0).DRAVANOR.Trav.nonCis > vXtbl(k + 1).Yr(1).DRAVANOR.Trav.nonCis Then s = s & msw_markc(24, tot, CLR_SUM)
 
         If s <> "" Then
             If k = -1 Then
@@ -1160,16 +1160,16 @@ L0:     Return 0
             sum4 = sum4 + vXtbl(k + 1).Yr(ly).inst.Grants.Cat4
         Next ly
         If Math.Abs(sum1 - vXtbl(k + 1).Total.inst.Grants.Cat1) > 0.005 Then
-            s = s & msw_markc(4, tot, 11)
+            s = s & msw_markc(4, tot, CLR_SUM)
         End If
         If Math.Abs(sum2 - vXtbl(k + 1).Total.inst.Grants.Cat2) > 0.005 Then
-            s = s & msw_markc(5, tot, 11)
+            s = s & msw_markc(5, tot, CLR_SUM)
         End If
         If Math.Abs(sum3 - vXtbl(k + 1).Total.inst.Grants.Cat3) > 0.005 Then
-            s = s & msw_markc(6, tot, 11)
+            s = s & msw_markc(6, tot, CLR_SUM)
         End If
         If Math.Abs(sum4 - vXtbl(k + 1).Total.inst.Grants.Cat4) > 0.005 Then
-            s = s & msw_markc(7, tot, 11)
+            s = s & msw_markc(7, tot, CLR_SUM)
         End If
 
         sum1 = 0
@@ -1183,16 +1183,16 @@ L0:     Return 0
             sum4 = sum4 + vXtbl(k + 1).Yr(ly).DRAVANOR.Grants.Cat4
         Next ly
         If Math.Abs(sum1 - vXtbl(k + 1).Total.DRAVANOR.Grants.Cat1) > 0.005 Then
-            s = s & msw_markc(4, row, 11)
+            s = s & msw_markc(4, row, CLR_SUM)
         End If
         If Math.Abs(sum2 - vXtbl(k + 1).Total.DRAVANOR.Grants.Cat2) > 0.005 Then
-            s = s & msw_markc(5, row, 11)
+            s = s & msw_markc(5, row, CLR_SUM)
         End If
         If Math.Abs(sum3 - vXtbl(k + 1).Total.DRAVANOR.Grants.Cat3) > 0.005 Then
-            s = s & msw_markc(6, row, 11)
+            s = s & msw_markc(6, row, CLR_SUM)
         End If
         If Math.Abs(sum4 - vXtbl(k + 1).Total.DRAVANOR.Grants.Cat4) > 0.005 Then
-            s = s & msw_markc(7, row, 11)
+            s = s & msw_markc(7, row, CLR_SUM)
         End If
 
         sum1 = 0
@@ -1204,13 +1204,13 @@ L0:     Return 0
             sum3 = sum3 + vXtbl(k + 1).Yr(ly).inst.Mat
         Next ly
         If Math.Abs(sum1 - vXtbl(k + 1).Total.inst.Equ.Cap) > 0.005 Then
-            s = s & msw_markc(10, tot, 11)
+            s = s & msw_markc(10, tot, CLR_SUM)
         End If
         If Math.Abs(sum2 - vXtbl(k + 1).Total.inst.Equ.Noncap) > 0.005 Then
-            s = s & msw_markc(11, tot, 11)
+            s = s & msw_markc(11, tot, CLR_SUM)
         End If
         If Math.Abs(sum3 - vXtbl(k + 1).Total.inst.Mat) > 0.005 Then
-            s = s & msw_markc(13, tot, 11)
+            s = s & msw_markc(13, tot, CLR_SUM)
         End If
 
         sum1 = 0
@@ -1222,13 +1222,13 @@ L0:     Return 0
             sum3 = sum3 + vXtbl(k + 1).Yr(ly).DRAVANOR.Mat
         Next ly
         If Math.Abs(sum1 - vXtbl(k + 1).Total.DRAVANOR.Equ.Cap) > 0.005 Then
-            s = s & msw_markc(10, row, 11)
+            s = s & msw_markc(10, row, CLR_SUM)
         End If
         If Math.Abs(sum2 - vXtbl(k + 1).Total.DRAVANOR.Equ.Noncap) > 0.005 Then
-            s = s & msw_markc(11, row, 11)
+            s = s & msw_markc(11, row, CLR_SUM)
         End If
         If Math.Abs(sum3 - vXtbl(k + 1).Total.DRAVANOR.Mat) > 0.005 Then
-            s = s & msw_markc(13, row, 11)
+            s = s & msw_markc(13, row, CLR_SUM)
         End If
 
         sum1 = 0
@@ -1244,19 +1244,19 @@ L0:     Return 0
             sum5 = sum5 + vXtbl(k + 1).Yr(ly).inst.Odc.Other
         Next ly
         If Math.Abs(sum1 - vXtbl(k + 1).Total.inst.Odc.Terg) > 0.005 Then
-            s = s & msw_markc(16, tot, 11)
+            s = s & msw_markc(16, tot, CLR_SUM)
         End If
         If Math.Abs(sum2 - vXtbl(k + 1).Total.inst.Odc.Comm) > 0.005 Then
-            s = s & msw_markc(17, tot, 11)
+            s = s & msw_markc(17, tot, CLR_SUM)
         End If
         If Math.Abs(sum3 - vXtbl(k + 1).Total.inst.Odc.Subs) > 0.005 Then
-            s = s & msw_markc(18, tot, 11)
+            s = s & msw_markc(18, tot, CLR_SUM)
         End If
         If Math.Abs(sum4 - vXtbl(k + 1).Total.inst.Odc.Logs) > 0.005 Then
-            s = s & msw_markc(19, tot, 11)
+            s = s & msw_markc(19, tot, CLR_SUM)
         End If
         If Math.Abs(sum5 - vXtbl(k + 1).Total.inst.Odc.Other) > 0.005 Then
-            s = s & msw_markc(20, tot, 11)
+            s = s & msw_markc(20, tot, CLR_SUM)
         End If
 
         sum1 = 0
@@ -1272,19 +1272,19 @@ L0:     Return 0
             sum5 = sum5 + vXtbl(k + 1).Yr(ly).DRAVANOR.Odc.Other
         Next ly
         If Math.Abs(sum1 - vXtbl(k + 1).Total.DRAVANOR.Odc.Terg) > 0.005 Then
-            s = s & msw_markc(16, row, 11)
+            s = s & msw_markc(16, row, CLR_SUM)
         End If
         If Math.Abs(sum2 - vXtbl(k + 1).Total.DRAVANOR.Odc.Comm) > 0.005 Then
-            s = s & msw_markc(17, row, 11)
+            s = s & msw_markc(17, row, CLR_SUM)
         End If
         If Math.Abs(sum3 - vXtbl(k + 1).Total.DRAVANOR.Odc.Subs) > 0.005 Then
-            s = s & msw_markc(18, row, 11)
+            s = s & msw_markc(18, row, CLR_SUM)
         End If
         If Math.Abs(sum4 - vXtbl(k + 1).Total.DRAVANOR.Odc.Logs) > 0.005 Then
-            s = s & msw_markc(19, row, 11)
+            s = s & msw_markc(19, row, CLR_SUM)
         End If
         If Math.Abs(sum5 - vXtbl(k + 1).Total.DRAVANOR.Odc.Other) > 0.005 Then
-            s = s & msw_markc(20, row, 11)
+            s = s & msw_markc(20, row, CLR_SUM)
         End If
 
         sum1 = 0
@@ -1296,13 +1296,13 @@ L0:     Return 0
             sum3 = sum3 + vXtbl(k + 1).Yr(ly).inst.Trav.nonCis
         Next ly
         If Math.Abs(sum1 - vXtbl(k + 1).Total.inst.Bank) > 0.005 Then
-            s = s & msw_markc(14, tot, 11)
+            s = s & msw_markc(14, tot, CLR_SUM)
         End If
         If Math.Abs(sum2 - vXtbl(k + 1).Total.inst.Trav.Cis) > 0.005 Then
-            s = s & msw_markc(23, tot, 11)
+            s = s & msw_markc(23, tot, CLR_SUM)
         End If
         If Math.Abs(sum3 - vXtbl(k + 1).Total.inst.Trav.nonCis) > 0.005 Then
-            s = s & msw_markc(24, tot, 11)
+            s = s & msw_markc(24, tot, CLR_SUM)
         End If
 
         sum1 = 0
@@ -1314,13 +1314,13 @@ L0:     Return 0
             sum3 = sum3 + vXtbl(k + 1).Yr(ly).DRAVANOR.Trav.nonCis
         Next ly
         If Math.Abs(sum1 - vXtbl(k + 1).Total.DRAVANOR.Bank) > 0.005 Then
-            s = s & msw_markc(14, row, 11)
+            s = s & msw_markc(14, row, CLR_SUM)
         End If
         If Math.Abs(sum2 - vXtbl(k + 1).Total.DRAVANOR.Trav.Cis) > 0.005 Then
-            s = s & msw_markc(23, row, 11)
+            s = s & msw_markc(23, row, CLR_SUM)
         End If
         If Math.Abs(sum3 - vXtbl(k + 1).Total.DRAVANOR.Trav.nonCis) > 0.005 Then
-            s = s & msw_markc(24, row, 11)
+            s = s & msw_markc(24, row, CLR_SUM)
         End If
 
         ' Row 28 holds the combined amount per year, starting at column 4 with Yr(0), and then the
@@ -1332,9 +1332,9 @@ L0:     Return 0
             ' Only -1 from msw_dblc counts as an unreadable cell here; any other value goes
             ' through the comparison.
             If totMoney = -1 Then
-                old = old & msw_markc(28, tot, 6)
+                old = old & msw_markc(28, tot, CLR_BAD)
             ElseIf Math.Abs(totMoney - totAll) > 0.005 Then
-                s = s & msw_markc(28, tot, 11)
+                s = s & msw_markc(28, tot, CLR_SUM)
             Else
                 ' vXtot is filled only from cells that match, so a year that does not match keeps
                 ' its previous value.
@@ -1347,9 +1347,9 @@ L0:     Return 0
         totAll = vXtbl(k + 1).Total.inst.Total + vXtbl(k + 1).Total.DRAVANOR.Total
         totMoney = msw_dblc(28, tot)
         If totMoney = -1 Then
-            old = old & msw_markc(28, tot, 6)
+            old = old & msw_markc(28, tot, CLR_BAD)
         ElseIf Math.Abs(totMoney - totAll) > 0.005 Then
-            s = s & msw_markc(28, tot, 11)
+            s = s & msw_markc(28, tot, CLR_SUM)
         Else
             vXtot(k + 1).Total = totMoney
         End If
@@ -1377,31 +1377,31 @@ L0:     Return 0
         d = "" : s = "" : f = -1
         itm.n = msw_intc(i, 1)
         If itm.n <= 0 Then
-            d = d + msw_markc(i, 1, 6) : f = 0
+            d = d + msw_markc(i, 1, CLR_BAD) : f = 0
         End If
         sx = msw_txtc(i, 2)
         If sx = "" Then
-            d = d + msw_markc(i, 2, 6) : f = 0
+            d = d + msw_markc(i, 2, CLR_BAD) : f = 0
         ElseIf sx = "5.1" Or sx = "5.2" Or sx = "5.3" Or sx = "5.4" Or sx = "5.5" Then
             sx = Mid$(sx, 3) : itm.x = sx
             GoTo L0
         Else
-            d = d + msw_markc(i, 2, 6) : f = 0
+            d = d + msw_markc(i, 2, CLR_BAD) : f = 0
         End If
 L0:     itm.Qty = msw_dblc(i, 5)
-        If itm.Qty < 0 Then d = d + msw_markc(i, 5, 6)
+        If itm.Qty < 0 Then d = d + msw_markc(i, 5, CLR_BAD)
         itm.Unit = msw_dblc(i, 6)
-        If itm.Unit < 0 Then d = d + msw_markc(i, 6, 6)
+        If itm.Unit < 0 Then d = d + msw_markc(i, 6, CLR_BAD)
         itm.Total = msw_dblc(i, 7)
         If itm.Total < 0 Then
-            d = d + msw_markc(i, 7, 6) : f = 0
+            d = d + msw_markc(i, 7, CLR_BAD) : f = 0
         ElseIf itm.Unit > 0 And itm.Qty > 0 Then
             xu = Math.Abs(itm.Qty * itm.Unit - itm.Total)
-            If xu > 0.005 Then s = s + msw_markc(i, 7, 11)
+            If xu > 0.005 Then s = s + msw_markc(i, 7, CLR_SUM)
         End If
         sx = msw_txtc(i, 4)
         cnt = get_qts(sx, itm.Qtr)
-        If cnt < 0 Then d = d + msw_markc(i, 4, 6) : f = 0
+        If cnt < 0 Then d = d + msw_markc(i, 4, CLR_BAD) : f = 0
         x1 = x1 + d : x2 = x2 + s
         If f <> 0 Then Return CType(cnt, Short)
 L1:     Return 0

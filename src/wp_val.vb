@@ -309,7 +309,7 @@ not_found:
 
             '*проверка наличия человеко-дней (Person Days (Sum))
             If subt_no < 0 Then
-              colend = colend & msw_markc(i, 1, 6)
+              colend = colend & msw_markc(i, 1, CLR_BAD)
               str_no = 0
             Else
               acc = 0
@@ -318,7 +318,7 @@ not_found:
                 ' Throughout this module, a msw_dblc result of -1 is treated as an unreadable
                 ' cell. That cell is marked and excluded from the sums.
                 If dur = -1 Then
-                  colend = colend & msw_markc(i, j, 6)
+                  colend = colend & msw_markc(i, j, CLR_BAD)
                   str_no = 0
                 Else
                   ' Person-days must be multiples of half a day. 2.5 doubles to 5 and passes; 2.3
@@ -336,13 +336,13 @@ not_found:
               '*проверяем итог по строке
               dur = msw_dblc(i, ncols)
               If dur = -1 Then
-                colend = colend & msw_markc(i, ncols, 6)
+                colend = colend & msw_markc(i, ncols, CLR_BAD)
                 str_no = 0
               ElseIf Math.Abs(dur - acc) > 0.005 Then
-                rowend = rowend & msw_markc(i, ncols, 11)
+                rowend = rowend & msw_markc(i, ncols, CLR_SUM)
                 str_no = 0
               ElseIf subt_no > 0 And Math.Abs(dur - md(0)) > 0.005 Then
-                rowend = rowend & msw_markc(i, ncols, 11)
+                rowend = rowend & msw_markc(i, ncols, CLR_SUM)
                 str_no = 0
               Else
                 If Math.Abs(CShort(dur * 2) - (dur * 2)) > 0.005 Then
@@ -358,7 +358,7 @@ not_found:
             et6 = cTechSubtask
             k = Len(et6)
             If Left(x, k) <> et6 Then
-              colend = colend & msw_markc(i, 1, 6)
+              colend = colend & msw_markc(i, 1, CLR_BAD)
               str_no = 0
             Else
               subt_no = subt_no + 1
@@ -368,7 +368,7 @@ not_found:
               ' rejected and logged with the row number.
               If dur <= 0 Then
                 errad(cErrTec & i)
-                colend = colend & msw_markc(i, ncols, 6)
+                colend = colend & msw_markc(i, ncols, CLR_BAD)
                 str_no = 0
               Else
                 If Math.Abs(CShort(dur * 2) - (dur * 2)) > 0.005 Then
@@ -384,7 +384,7 @@ not_found:
         '*проверка наличия последней строки "Total Person Days"
         If x <> cTechTotal Then
           errad(msw_unesc(cTech) & cErrTot)
-          colend = colend & msw_markc(nrows, 1, 6)
+          colend = colend & msw_markc(nrows, 1, CLR_BAD)
           str_no = 0
         Else
           '*проверка ячеек последнего ряда (строки с суммами)
@@ -392,10 +392,10 @@ not_found:
           For j = 2 To mx
             dur = msw_dblc(nrows, j)
             If dur = -1 Then
-              colend = colend & msw_markc(nrows, j, 6)
+              colend = colend & msw_markc(nrows, j, CLR_BAD)
               str_no = 0
             ElseIf Math.Abs(dur - m2(j - 1)) > 0.005 Then
-              rowend = rowend & msw_markc(nrows, j, 11)
+              rowend = rowend & msw_markc(nrows, j, CLR_SUM)
               str_no = 0
             Else
               acc = acc + dur
@@ -404,13 +404,13 @@ not_found:
           Next j
           dur = msw_dblc(nrows, ncols)
           If dur = -1 Then
-            colend = colend & msw_markc(nrows, ncols, 6)
+            colend = colend & msw_markc(nrows, ncols, CLR_BAD)
             str_no = 0
           ElseIf Math.Abs(dur - acc) > 0.005 Then
-            rowend = rowend & msw_markc(nrows, ncols, 11)
+            rowend = rowend & msw_markc(nrows, ncols, CLR_SUM)
             str_no = 0
           ElseIf Math.Abs(dur - m2(0)) > 0.005 Then
-            rowend = rowend & msw_markc(nrows, ncols, 11)
+            rowend = rowend & msw_markc(nrows, ncols, CLR_SUM)
             str_no = 0
           Else
             vMd(0) = dur
@@ -600,7 +600,7 @@ end_row:
                           ssub = msw_txtc(ii, 1)
                           If ssub = "" Then
                             exc_cell(WP_PERS_NAME, inst, "I", ii, 1)
-                            row_err = row_err & msw_markc(ii, 1, 6)
+                            row_err = row_err & msw_markc(ii, 1, CLR_BAD)
                             str_no = 0
                           End If
 
@@ -608,7 +608,7 @@ end_row:
                           ssub = msw_txtc(ii, 5)
                           If ssub = "" Then
                             exc_cell(WP_PERS_FUNC, inst, "I", ii, 5)
-                            row_err = row_err & msw_markc(ii, 5, 6)
+                            row_err = row_err & msw_markc(ii, 5, CLR_BAD)
                             str_no = 0
                           End If
 
@@ -616,7 +616,7 @@ end_row:
                           ssub = msw_txtc(ii, 4)
                           If ssub = "" Then
                             exc_cell(WP_PERS_NOWPN, inst, "I", ii, 4)
-                            row_err = row_err & msw_markc(ii, 4, 6)
+                            row_err = row_err & msw_markc(ii, 4, CLR_BAD)
                             str_no = 0
                           Else
                             ' The role cell holds up to three comma-separated codes. The first
@@ -634,7 +634,7 @@ end_row:
                               ' "1" matches " 1 " but not the "1" inside " 1.1 ".
                               If InStr(" 1.1 1.2 1.3 1.4 2.1 2.2 2.3 2.4 3.1 3.2 3.3 3.4 4.1 4.2 4.3 4.4 4.5 4.6 4.7 4.8 4.9 5.1 5.2 1 2 3 4 5 ", " " & ab & " ") = 0 Then
                                 exc_cell(WP_PERS_WPN, inst, "I", ii, 4)
-                                row_err = row_err & msw_markc(ii, 4, 6)
+                                row_err = row_err & msw_markc(ii, 4, CLR_BAD)
                                 str_no = 0
                                 uh = -1
                               Else
@@ -647,7 +647,7 @@ end_row:
 
                                   If InStr(" 1.1 1.2 1.3 1.4 2.1 2.2 2.3 2.4 3.1 3.2 3.3 3.4 4.1 4.2 4.3 4.4 4.5 4.6 4.7 4.8 4.9 5.1 5.2 1 2 3 4 5 ", " " & ab & " ") = 0 Then
                                     exc_cell(WP_PERS_WPN, inst, "I", ii, 4)
-                                    row_err = row_err & msw_markc(ii, 4, 6)
+                                    row_err = row_err & msw_markc(ii, 4, CLR_BAD)
                                     str_no = 0
                                     uh = -1
                                   End If
@@ -660,7 +660,7 @@ end_row:
                             If uh >= 0 Then
                               If InStr(" 1.1 1.2 1.3 1.4 2.1 2.2 2.3 2.4 3.1 3.2 3.3 3.4 4.1 4.2 4.3 4.4 4.5 4.6 4.7 4.8 4.9 5.1 5.2 1 2 3 4 5 ", " " & ssub & " ") = 0 Then
                                 exc_cell(WP_PERS_WPN, inst, "I", ii, 4)
-                                row_err = row_err & msw_markc(ii, 4, 6)
+                                row_err = row_err & msw_markc(ii, 4, CLR_BAD)
                                 str_no = 0
                               End If
                             End If
@@ -669,7 +669,7 @@ end_row:
                           '*проверяем  Man-days per year
                           ut = msw_dblc(ii, 6)
                           If ut = -1 Then
-                            row_err = row_err & msw_markc(ii, 6, 6)
+                            row_err = row_err & msw_markc(ii, 6, CLR_BAD)
                             str_no = 0
                           Else
                             If chk_part Then
@@ -688,7 +688,7 @@ end_row:
                           '*person days
                           pd = msw_dblc(ii, 7)
                           If pd = -1 Then
-                            row_err = row_err & msw_markc(ii, 7, 6)
+                            row_err = row_err & msw_markc(ii, 7, CLR_BAD)
                             str_no = 0
                           Else
                             If Math.Abs(CShort(pd * 2) - (pd * 2)) > 0.005 Then
@@ -705,7 +705,7 @@ end_row:
 
                           csub = msw_dblc(ii, 8)
                           If csub = -1 Then
-                            row_err = row_err & msw_markc(ii, 8, 6)
+                            row_err = row_err & msw_markc(ii, 8, CLR_BAD)
                             str_no = 0
                           Else
                             et2 = et2 + csub
@@ -714,7 +714,7 @@ end_row:
                               ' 100 = 3000. If either input is unreadable this comparison is
                               ' skipped, but the payment still counts toward et2.
                               If Math.Abs(ut * pd - csub) > 0.005 Then
-                                sum_err = sum_err & msw_markc(ii, 8, 11)
+                                sum_err = sum_err & msw_markc(ii, 8, CLR_SUM)
                                 str_no = 0
                               End If
                             End If
@@ -723,10 +723,10 @@ end_row:
                         '*проверяем Totals по Category I
                         pd = msw_dblc(nrows, 2)
                         If pd = -1 Then
-                          row_err = row_err & msw_markc(nrows, 2, 6)
+                          row_err = row_err & msw_markc(nrows, 2, CLR_BAD)
                           str_no = 0
                         ElseIf Math.Abs(pd - et1) > 0.005 Then
-                          sum_err = sum_err & msw_markc(nrows, 2, 11)
+                          sum_err = sum_err & msw_markc(nrows, 2, CLR_SUM)
                           str_no = 0
                         Else
                           vPers(inst + 1).Cat1 = pd
@@ -734,10 +734,10 @@ end_row:
 
                         csub = msw_dblc(nrows, 3)
                         If csub = -1 Then    '*по столбцу "Total Payments"
-                          row_err = row_err & msw_markc(nrows, 3, 6)
+                          row_err = row_err & msw_markc(nrows, 3, CLR_BAD)
                           str_no = 0
                         ElseIf Math.Abs(csub - et2) > 0.005 Then
-                          sum_err = sum_err & msw_markc(nrows, 3, 11)
+                          sum_err = sum_err & msw_markc(nrows, 3, CLR_SUM)
                           str_no = 0
                         Else
                           vGrants(inst + 1).Cat1 = csub
@@ -819,7 +819,7 @@ cat1_end:
                           ssub = msw_txtc(ii, 1)
                           If ssub = "" Then
                             exc_cell(WP_PERS_NAME, inst, "II", ii, 1)
-                            row_err = row_err & msw_markc(ii, 1, 6)
+                            row_err = row_err & msw_markc(ii, 1, CLR_BAD)
                             str_no = 0
                           End If
 
@@ -827,14 +827,14 @@ cat1_end:
                           ssub = msw_txtc(ii, 4)
                           If ssub = "" Then
                             exc_cell(WP_PERS_FUNC, inst, "II", ii, 4)
-                            row_err = row_err & msw_markc(ii, 4, 6)
+                            row_err = row_err & msw_markc(ii, 4, CLR_BAD)
                             str_no = 0
                           End If
 
                           '*проверяем  Man-days per year
                           ut = msw_dblc(ii, 5)
                           If ut = -1 Then
-                            row_err = row_err & msw_markc(ii, 5, 6)
+                            row_err = row_err & msw_markc(ii, 5, CLR_BAD)
                             str_no = 0
                           Else
                             If Math.Abs(CShort(ut) - ut) > 0.005 Then
@@ -851,7 +851,7 @@ cat1_end:
                           '*person days
                           pd = msw_dblc(ii, 6)
                           If pd = -1 Then
-                            row_err = row_err & msw_markc(ii, 6, 6)
+                            row_err = row_err & msw_markc(ii, 6, CLR_BAD)
                             str_no = 0
                           Else
                             If Math.Abs(CShort(pd * 2) - (pd * 2)) > 0.005 Then
@@ -865,13 +865,13 @@ cat1_end:
 
                           csub = msw_dblc(ii, 7)
                           If csub = -1 Then
-                            row_err = row_err & msw_markc(ii, 7, 6)
+                            row_err = row_err & msw_markc(ii, 7, CLR_BAD)
                             str_no = 0
                           Else
                             et2 = et2 + csub
                             If ut <> -1 And pd <> -1 Then
                               If Math.Abs(ut * pd - csub) > 0.005 Then
-                                sum_err = sum_err & msw_markc(ii, 7, 11)
+                                sum_err = sum_err & msw_markc(ii, 7, CLR_SUM)
                                 str_no = 0
                               End If
                             End If
@@ -881,10 +881,10 @@ cat1_end:
                         '*проверяем Totals по Category II
                         pd = msw_dblc(nrows, 2)
                         If pd = -1 Then
-                          row_err = row_err & msw_markc(nrows, 2, 6)
+                          row_err = row_err & msw_markc(nrows, 2, CLR_BAD)
                           str_no = 0
                         ElseIf Math.Abs(pd - et1) > 0.005 Then
-                          sum_err = sum_err & msw_markc(nrows, 2, 11)
+                          sum_err = sum_err & msw_markc(nrows, 2, CLR_SUM)
                           str_no = 0
                         Else
                           vPers(inst + 1).Cat2 = pd
@@ -892,10 +892,10 @@ cat1_end:
 
                         csub = msw_dblc(nrows, 3)
                         If csub = -1 Then    '*по столбцу "Total Payments"
-                          row_err = row_err & msw_markc(nrows, 3, 6)
+                          row_err = row_err & msw_markc(nrows, 3, CLR_BAD)
                           str_no = 0
                         ElseIf Math.Abs(csub - et2) > 0.005 Then
-                          sum_err = sum_err & msw_markc(nrows, 3, 11)
+                          sum_err = sum_err & msw_markc(nrows, 3, CLR_SUM)
                           str_no = 0
                         Else
                           vGrants(inst + 1).Cat2 = csub
@@ -976,7 +976,7 @@ cat2_end:
                         ssub = msw_txtc(ii, 1)
                         If ssub = "" Then
                           exc_cell(WP_PERS_NAME, inst, "III", ii, 1)
-                          row_err = row_err & msw_markc(ii, 1, 6)
+                          row_err = row_err & msw_markc(ii, 1, CLR_BAD)
                           str_no = 0
                         End If
 
@@ -984,14 +984,14 @@ cat2_end:
                         ssub = msw_txtc(ii, 3)
                         If ssub = "" Then
                           exc_cell(WP_PERS_FUNC, inst, "III", ii, 3)
-                          row_err = row_err & msw_markc(ii, 3, 6)
+                          row_err = row_err & msw_markc(ii, 3, CLR_BAD)
                           str_no = 0
                         End If
 
                         '*проверяем  Man-days per year
                         ut = msw_dblc(ii, 4)
                         If ut = -1 Then
-                          row_err = row_err & msw_markc(ii, 4, 6)
+                          row_err = row_err & msw_markc(ii, 4, CLR_BAD)
                           str_no = 0
                         Else
                           If Math.Abs(CShort(ut) - ut) > 0.005 Then
@@ -1008,7 +1008,7 @@ cat2_end:
                         '*person days
                         pd = msw_dblc(ii, 5)
                         If pd = -1 Then
-                          row_err = row_err & msw_markc(ii, 5, 6)
+                          row_err = row_err & msw_markc(ii, 5, CLR_BAD)
                           str_no = 0
                         Else
                           If Math.Abs(CShort(pd * 2) - (pd * 2)) > 0.005 Then
@@ -1022,13 +1022,13 @@ cat2_end:
 
                         csub = msw_dblc(ii, 6)
                         If csub = -1 Then
-                          row_err = row_err & msw_markc(ii, 6, 6)
+                          row_err = row_err & msw_markc(ii, 6, CLR_BAD)
                           str_no = 0
                         Else
                           et2 = et2 + csub
                           If ut <> -1 And pd <> -1 Then
                             If Math.Abs(ut * pd - csub) > 0.005 Then
-                              sum_err = sum_err & msw_markc(ii, 6, 11)
+                              sum_err = sum_err & msw_markc(ii, 6, CLR_SUM)
                               str_no = 0
                             End If
                           End If
@@ -1038,10 +1038,10 @@ cat2_end:
                       '*проверяем Totals по Category III
                       pd = msw_dblc(nrows, 2)
                       If pd = -1 Then
-                        row_err = row_err & msw_markc(nrows, 2, 6)
+                        row_err = row_err & msw_markc(nrows, 2, CLR_BAD)
                         str_no = 0
                       ElseIf Math.Abs(pd - et1) > 0.005 Then
-                        sum_err = sum_err & msw_markc(nrows, 2, 11)
+                        sum_err = sum_err & msw_markc(nrows, 2, CLR_SUM)
                         str_no = 0
                       Else
                         vPers(inst + 1).Cat3 = pd
@@ -1049,10 +1049,10 @@ cat2_end:
 
                       csub = msw_dblc(nrows, 3)
                       If csub = -1 Then    '*по столбцу "Total Payments"
-                        row_err = row_err & msw_markc(nrows, 3, 6)
+                        row_err = row_err & msw_markc(nrows, 3, CLR_BAD)
                         str_no = 0
                       ElseIf Math.Abs(csub - et2) > 0.005 Then
-                        sum_err = sum_err & msw_markc(nrows, 3, 11)
+                        sum_err = sum_err & msw_markc(nrows, 3, CLR_SUM)
                         str_no = 0
                       Else
                         vGrants(inst + 1).Cat3 = csub
@@ -1133,7 +1133,7 @@ CategoryIV:
                         ssub = msw_txtc(ii, ncols)
                         If ssub = "" Then
                           exc_cell(WP_PERS_FUNC, inst, "IV", ii, ncols)
-                          row_err = row_err & msw_markc(ii, ncols, 6)
+                          row_err = row_err & msw_markc(ii, ncols, CLR_BAD)
                           str_no = 0
                         End If
 
@@ -1141,7 +1141,7 @@ CategoryIV:
                         If ncols > 0 Then
                           rowspn = msw_intc(ii, 1)
                           If rowspn = -1 Then
-                            row_err = row_err & msw_markc(ii, 1, 6)
+                            row_err = row_err & msw_markc(ii, 1, CLR_BAD)
                             str_no = 0
                           ElseIf rowspn = 0 Then
                             rowspn = 1
@@ -1154,7 +1154,7 @@ CategoryIV:
                         '*проверяем  Man-days per year
                         ut = msw_dblc(ii, 2 + ncols)
                         If ut = -1 Then
-                          row_err = row_err & msw_markc(ii, 2 + ncols, 6)
+                          row_err = row_err & msw_markc(ii, 2 + ncols, CLR_BAD)
                           str_no = 0
                         Else
                           If Math.Abs(CShort(ut) - ut) > 0.005 Then
@@ -1171,7 +1171,7 @@ CategoryIV:
                         '*person days
                         pd = msw_dblc(ii, 3 + ncols)
                         If pd = -1 Then
-                          row_err = row_err & msw_markc(ii, 3 + ncols, 6)
+                          row_err = row_err & msw_markc(ii, 3 + ncols, CLR_BAD)
                           str_no = 0
                         Else
                           If Math.Abs(CShort(pd * 2) - (pd * 2)) > 0.005 Then
@@ -1187,13 +1187,13 @@ CategoryIV:
 
                         csub = msw_dblc(ii, 4 + ncols)
                         If csub = -1 Then
-                          row_err = row_err & msw_markc(ii, 4 + ncols, 6)
+                          row_err = row_err & msw_markc(ii, 4 + ncols, CLR_BAD)
                           str_no = 0
                         Else
                           et2 = et2 + csub
                           If ut <> -1 And pd <> -1 Then
                             If Math.Abs(ut * pd - csub) > 0.005 Then
-                              sum_err = sum_err & msw_markc(ii, 4 + ncols, 11)
+                              sum_err = sum_err & msw_markc(ii, 4 + ncols, CLR_SUM)
                               str_no = 0
                             End If
                           End If
@@ -1205,10 +1205,10 @@ CategoryIV:
                       '*проверяем Totals по Category IV
                       pd = msw_dblc(nrows, 2)
                       If pd = -1 Then
-                        row_err = row_err & msw_markc(nrows, 2, 6)
+                        row_err = row_err & msw_markc(nrows, 2, CLR_BAD)
                         str_no = 0
                       ElseIf Math.Abs(pd - et1) > 0.005 Then
-                        sum_err = sum_err & msw_markc(nrows, 2, 11)
+                        sum_err = sum_err & msw_markc(nrows, 2, CLR_SUM)
                         str_no = 0
                       Else
                         vPers(inst + 1).Cat4 = pd
@@ -1216,10 +1216,10 @@ CategoryIV:
 
                       csub = msw_dblc(nrows, 3)
                       If csub = -1 Then    '*по столбцу "Total Payments"
-                        row_err = row_err & msw_markc(nrows, 3, 6)
+                        row_err = row_err & msw_markc(nrows, 3, CLR_BAD)
                         str_no = 0
                       ElseIf Math.Abs(csub - et2) > 0.005 Then
-                        sum_err = sum_err & msw_markc(nrows, 3, 11)
+                        sum_err = sum_err & msw_markc(nrows, 3, CLR_SUM)
                         str_no = 0
                       Else
                         vGrants(inst + 1).Cat4 = csub
@@ -1629,7 +1629,7 @@ empty_row:
                 If Not em_hdr(msg) Then
                   errad(cErrHdr & cEquTbk)
                   ' A heading mismatch is logged and marked but does not by itself fail the table.
-                  msw_markc(2, 1, 6)
+                  msw_markc(2, 1, CLR_BAD)
                 End If
 
                 ' Scanning starts at row 6, because i is incremented before each row is read.
@@ -1651,14 +1651,14 @@ empty_row:
                   ' set, in which case the row is only marked.
                   If y = "" Or (inst = -1 And Left(y, 1) <> "i" And y <> "t") Then
                     If errcost Then
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                     Else
                       If inst = -1 Then
                         errad(cErrRow & CStr(i) & ": " & cEquTbk & cEquInx)
                       Else
                         errad(cErrRow & CStr(i) & ": " & cEquTbk)
                       End If
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       GoTo table_str_item
                     End If
                   End If
@@ -1671,7 +1671,7 @@ empty_row:
                     ' the scan.
                     If t <= inst Then
                       errad(cErrInn & i & ": " & cEquTbk)
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       GoTo table_str_item
                     End If
 
@@ -1688,7 +1688,7 @@ empty_row:
                     ' heading.
                     If t > vInst Then
                       exc_inst(WP_EMO_XINST, t, sktabl)
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       errcost = True
                     Else
                       errcost = False
@@ -1699,13 +1699,13 @@ empty_row:
 
                     If y = "s" Then
                       If errcost Then
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       Else
                         '*Суммарная стоимость
                         dana = msw_dblc(i, 2)
 
                         If dana = -1 Then
-                          rowend = rowend & msw_markc(i, 2, 6)
+                          rowend = rowend & msw_markc(i, 2, CLR_BAD)
                         Else
                           Sek(inst + 1).Total = dana
                           sum_ist = sum_ist + dana
@@ -1713,7 +1713,7 @@ empty_row:
                           ' A subtotal must equal the sum of item totals since the group heading.
                           ' It is stored even when it does not match.
                           If Math.Abs(dana - sum_dana) > 0.005 Then
-                            sum_err = sum_err & msw_markc(i, 2, 11)
+                            sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                           End If
                         End If
                       End If
@@ -1724,16 +1724,16 @@ empty_row:
                       ' way.
                       If i <> nrows Then
                         errad(cErrTotE & cEquTbk)
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       End If
                       '*проверка суммы по выбранному обьекту=total cost category
                       dana = msw_dblc(i, 2)
 
                       If dana = -1 Then
-                        rowend = rowend & msw_markc(i, 2, 6)
+                        rowend = rowend & msw_markc(i, 2, CLR_BAD)
                       Else
                         If Math.Abs(dana - sum_ist) > 0.005 Then
-                          sum_err = sum_err & msw_markc(i, 2, 11)
+                          sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                         Else
                           ' With a single group and no subtotal row, the total row supplies that
                           ' performer's total. With several groups, a missing subtotal is reported
@@ -1753,12 +1753,12 @@ empty_row:
                     Else
                       If inst = -1 Then
                         errad(cErrNoi & cEquTbk)
-                        msw_markc(i, 3, 6)
+                        msw_markc(i, 3, CLR_BAD)
                         GoTo table_str_item
                       End If
 
                       If errcost Then
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       Else
                         If y <> "c" Then
                           err_count = err_count + 1
@@ -1782,7 +1782,7 @@ empty_row:
 
                             If Math.Abs(dana * t - Sem(err_count).Total) > 0.005 Then
                               errad(cErrItex & CStr(Sem(err_count).n) & ": " & cEquTbk)
-                              msw_markc(i, 4, 11)
+                              msw_markc(i, 4, CLR_SUM)
                             End If
 
                             For j = 1 To vQuarters
@@ -1881,7 +1881,7 @@ check_tbr:
                 msg = "2-1"
                 If Not em_hdr(msg) Then
                   errad(cErrHdr & cEquTbr)
-                  msw_markc(2, 1, 6)
+                  msw_markc(2, 1, CLR_BAD)
                 End If
                 i = 5     '*6-я строка таблицы - первая строка с данными
                 inst = -1
@@ -1897,14 +1897,14 @@ check_tbr:
 
                   If y = "" Or (inst = -1 And Left(y, 1) <> "i" And y <> "t") Then
                     If errcost Then
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                     Else
                       If inst = -1 Then
                         errad(cErrRow & CStr(i) & ": " & cEquTbr & cEquInx)
                       Else
                         errad(cErrRow & CStr(i) & ": " & cEquTbr)
                       End If
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       GoTo table_str_item2
                     End If
                   End If
@@ -1915,7 +1915,7 @@ check_tbr:
 
                     If t <= inst Then
                       errad(cErrInn & i & ": " & cEquTbr)
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       GoTo table_str_item2
                     End If
 
@@ -1927,7 +1927,7 @@ check_tbr:
 
                     If t > vInst Then
                       exc_inst(WP_EMO_XINST, t, sktabl)
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       errcost = True
                     Else
                       errcost = False
@@ -1940,19 +1940,19 @@ check_tbr:
 
                     If y = "s" Then
                       If errcost Then
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       Else
                         '*проверка общей суммы
                         dana = msw_dblc(i, 2)
 
                         If dana = -1 Then
-                          rowend = rowend & msw_markc(i, 2, 6)
+                          rowend = rowend & msw_markc(i, 2, CLR_BAD)
                         Else
                           Ser(inst + 1).Total = dana
                           sum_ist = sum_ist + dana
 
                           If Math.Abs(dana - sum_dana) > 0.005 Then
-                            sum_err = sum_err & msw_markc(i, 2, 11)
+                            sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                           End If
                         End If
                       End If
@@ -1962,17 +1962,17 @@ check_tbr:
 
                       If i <> nrows Then
                         errad(cErrTotE & cEquTbr)
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       End If
 
                       '*проверка суммы по выбранному обьекту=total cost category
                       dana = msw_dblc(i, 2)
 
                       If dana = -1 Then
-                        rowend = rowend & msw_markc(i, 2, 6)
+                        rowend = rowend & msw_markc(i, 2, CLR_BAD)
                       Else
                         If Math.Abs(dana - sum_ist) > 0.005 Then
-                          sum_err = sum_err & msw_markc(i, 2, 11)
+                          sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                         Else
                           If Not errcost And inst >= 0 Then
                             If Ser(inst + 1).Total = 0 Then
@@ -1991,12 +1991,12 @@ check_tbr:
 
                       If inst = -1 Then
                         errad(cErrNoi & cEquTbr)
-                        msw_markc(i, 3, 6)
+                        msw_markc(i, 3, CLR_BAD)
                         GoTo table_str_item2
                       End If
 
                       If errcost Then
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       Else
                         If y <> "c" Then
 
@@ -2015,7 +2015,7 @@ check_tbr:
 
                             If Math.Abs(dana * t - Sem(err_count).Total) > 0.005 Then
                               errad(cErrItex & CStr(Sem(err_count).n) & ": " & cEquTbr)
-                              msw_markc(i, 4, 11)
+                              msw_markc(i, 4, CLR_SUM)
                             End If
 
                             For j = 1 To vQuarters
@@ -2114,7 +2114,7 @@ materials:
                 msg = "3"
                 If Not em_hdr(msg) Then
                   errad(cErrHdr & cMatTbk)
-                  msw_markc(2, 1, 6)
+                  msw_markc(2, 1, CLR_BAD)
                 End If
 
                 i = 5     '*6-я строка таблицы - первая строка с данными
@@ -2130,14 +2130,14 @@ materials:
 
                   If y = "" Or (inst = -1 And Left(y, 1) <> "i" And y <> "t") Then
                     If errcost Then
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                     Else
                       If inst = -1 Then
                         errad(cErrRow & CStr(i) & ": " & cMatTbk & cEquInx)
                       Else
                         errad(cErrRow & CStr(i) & ": " & cMatTbk)
                       End If
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       GoTo table_itr_1
                     End If
                   End If
@@ -2148,7 +2148,7 @@ materials:
 
                     If t <= inst Then
                       errad(cErrInn & i & ": " & cMatTbk)
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       GoTo table_itr_1
                     End If
 
@@ -2160,7 +2160,7 @@ materials:
 
                     If t > vInst Then
                       exc_inst(WP_EMO_XINST, t, sktabl)
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       errcost = True
                     Else
                       errcost = False
@@ -2173,19 +2173,19 @@ materials:
 
                     If y = "s" Then
                       If errcost Then
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       Else
                         '*проверка общей суммы
                         dana = msw_dblc(i, 2)
 
                         If dana = -1 Then
-                          rowend = rowend & msw_markc(i, 2, 6)
+                          rowend = rowend & msw_markc(i, 2, CLR_BAD)
                         Else
                           Smk(inst + 1).Total = dana
                           sum_ist = sum_ist + dana
 
                           If Math.Abs(dana - sum_dana) > 0.005 Then
-                            sum_err = sum_err & msw_markc(i, 2, 11)
+                            sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                           End If
                         End If
                       End If
@@ -2195,17 +2195,17 @@ materials:
 
                       If i <> nrows Then
                         errad(cErrTotE & cMatTbk)
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       End If
 
                       '*проверка суммы по выбранному обьекту=total cost category
                       dana = msw_dblc(i, 2)
 
                       If dana = -1 Then
-                        rowend = rowend & msw_markc(i, 2, 6)
+                        rowend = rowend & msw_markc(i, 2, CLR_BAD)
                       Else
                         If Math.Abs(dana - sum_ist) > 0.005 Then
-                          sum_err = sum_err & msw_markc(i, 2, 11)
+                          sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                         Else
                           If Not errcost And inst >= 0 Then
                             If Smk(inst + 1).Total = 0 Then
@@ -2224,12 +2224,12 @@ materials:
 
                       If inst = -1 Then
                         errad(cErrNoi & cMatTbk)
-                        msw_markc(i, 3, 6)
+                        msw_markc(i, 3, CLR_BAD)
                         GoTo table_itr_1
                       End If
 
                       If errcost Then
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       Else
                         If y <> "c" Then
                           err_count = err_count + 1
@@ -2247,7 +2247,7 @@ materials:
 
                             If Math.Abs(dana * t - Sem(err_count).Total) > 0.005 Then
                               errad(cErrItex & CStr(Sem(err_count).n) & ": " & cMatTbk)
-                              msw_markc(i, 4, 11)
+                              msw_markc(i, 4, CLR_SUM)
                             End If
 
                             For j = 1 To vQuarters
@@ -2332,7 +2332,7 @@ check_mtr:
                 msg = "3-1"
                 If Not em_hdr(msg) Then
                   errad(cErrHdr & cMatTbr)
-                  msw_markc(2, 1, 6)
+                  msw_markc(2, 1, CLR_BAD)
                 End If
 
                 i = 5     '*6-я строка таблицы - первая строка с данными
@@ -2348,14 +2348,14 @@ check_mtr:
 
                   If y = "" Or (inst = -1 And Left(y, 1) <> "i" And y <> "t") Then
                     If errcost Then
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                     Else
                       If inst = -1 Then
                         errad(cErrRow & CStr(i) & ": " & cMatTbr & cEquInx)
                       Else
                         errad(cErrRow & CStr(i) & ": " & cMatTbr)
                       End If
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       GoTo table_itr_2
                     End If
                   End If
@@ -2366,7 +2366,7 @@ check_mtr:
 
                     If t <= inst Then
                       errad(cErrInn & i & ": " & cMatTbr)
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       GoTo table_itr_2
                     End If
 
@@ -2378,7 +2378,7 @@ check_mtr:
 
                     If t > vInst Then
                       exc_inst(WP_EMO_XINST, t, sktabl)
-                      rowend = rowend & msw_markc(i, 1, 6)
+                      rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       errcost = True
                     Else
                       errcost = False
@@ -2391,19 +2391,19 @@ check_mtr:
 
                     If y = "s" Then
                       If errcost Then
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       Else
                         '*проверка общей суммы
                         dana = msw_dblc(i, 2)
 
                         If dana = -1 Then
-                          rowend = rowend & msw_markc(i, 2, 6)
+                          rowend = rowend & msw_markc(i, 2, CLR_BAD)
                         Else
                           Smr(inst + 1).Total = dana
                           sum_ist = sum_ist + dana
 
                           If Math.Abs(dana - sum_dana) > 0.005 Then
-                            sum_err = sum_err & msw_markc(i, 2, 11)
+                            sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                           End If
                         End If
                       End If
@@ -2413,17 +2413,17 @@ check_mtr:
 
                       If i <> nrows Then
                         errad(cErrTotE & cMatTbr)
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       End If
 
                       '*проверка суммы по выбранному обьекту=total cost category
                       dana = msw_dblc(i, 2)
 
                       If dana = -1 Then
-                        rowend = rowend & msw_markc(i, 2, 6)
+                        rowend = rowend & msw_markc(i, 2, CLR_BAD)
                       Else
                         If Math.Abs(dana - sum_ist) > 0.005 Then
-                          sum_err = sum_err & msw_markc(i, 2, 11)
+                          sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                         Else
                           If Not errcost And inst >= 0 Then
                             If Smr(inst + 1).Total = 0 Then
@@ -2442,12 +2442,12 @@ check_mtr:
 
                       If inst = -1 Then
                         errad(cErrNoi & cMatTbr)
-                        msw_markc(i, 3, 6)
+                        msw_markc(i, 3, CLR_BAD)
                         GoTo table_itr_2
                       End If
 
                       If errcost Then
-                        rowend = rowend & msw_markc(i, 1, 6)
+                        rowend = rowend & msw_markc(i, 1, CLR_BAD)
                       Else
                         If y <> "c" Then
                           err_count = err_count + 1
@@ -2465,7 +2465,7 @@ check_mtr:
 
                             If Math.Abs(dana * t - Sem(err_count).Total) > 0.005 Then
                               errad(cErrItex & CStr(Sem(err_count).n) & ": " & cMatTbr)
-                              msw_markc(i, 4, 11)
+                              msw_markc(i, 4, CLR_SUM)
                             End If
 
                             For j = 1 To vQuarters
@@ -2760,7 +2760,7 @@ err1:
               msg = "4"
               If Not em_hdr(msg) Then
                 errad(cErrHdr & cOdcTbk)
-                msw_markc(2, 1, 6)
+                msw_markc(2, 1, CLR_BAD)
               End If
 
               i = 5     '*6-я строка таблицы - первая строка с данными
@@ -2781,7 +2781,7 @@ err1:
                     errad(cErrRow & CStr(i) & ": " & cOdcTbk)
                   End If
 
-                  errcost = errcost & msw_markc(i, 1, 6)
+                  errcost = errcost & msw_markc(i, 1, CLR_BAD)
 
                   GoTo checking_next
                 End If
@@ -2792,7 +2792,7 @@ err1:
 
                   If t <= inst Then    '*inst,номер обьекта, t получаем в строке перед секцией
                     errad(cErrInn & i & ": " & cOdcTbk)
-                    errcost = errcost & msw_markc(i, 1, 6)
+                    errcost = errcost & msw_markc(i, 1, CLR_BAD)
                     GoTo checking_next
                   End If
                   If Not inst < 0 Then
@@ -2811,13 +2811,13 @@ err1:
                     dana = msw_dblc(i, 2)
 
                     If dana = -1 Then
-                      errcost = errcost & msw_markc(i, 2, 6)
+                      errcost = errcost & msw_markc(i, 2, CLR_BAD)
                     Else
                       Odk(inst + 1).Total.Total = dana
                       sum_ist = sum_ist + dana
 
                       If Math.Abs(dana - sum_dana) > 0.005 Then
-                        sum_err = sum_err & msw_markc(i, 2, 11)
+                        sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                       End If
                     End If
 
@@ -2825,16 +2825,16 @@ err1:
                     value = -1
                     If i <> nrows Then
                       errad(cErrTotE & cOdcTbk)
-                      errcost = errcost & msw_markc(i, 1, 6)
+                      errcost = errcost & msw_markc(i, 1, CLR_BAD)
                     End If
                     '*проверка суммы по выбранному обьекту=total cost category
                     dana = msw_dblc(i, 2)
 
                     If dana = -1 Then
-                      errcost = errcost & msw_markc(i, 2, 6)
+                      errcost = errcost & msw_markc(i, 2, CLR_BAD)
                     Else
                       If Math.Abs(dana - sum_ist) > 0.005 Then
-                        sum_err = sum_err & msw_markc(i, 2, 11)
+                        sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                       Else
                         If Not inst < 0 Then
                           If Odk(inst + 1).Total.Total = 0 Then
@@ -2852,7 +2852,7 @@ err1:
 
                     If inst = -1 Then
                       errad(cErrNoi & cOdcTbk)
-                      msw_markc(i, 3, 6)
+                      msw_markc(i, 3, CLR_BAD)
                       GoTo checking_next
                     End If
                     If x <> "c" Then
@@ -2867,7 +2867,7 @@ err1:
 
                         If Math.Abs(dana * t - Odc(nodc).Total) > 0.005 Then
                           errad(cErrItex & CStr(Odc(nodc).n) & ": " & cOdcTbk)
-                          msw_markc(i, 4, 11)
+                          msw_markc(i, 4, CLR_SUM)
                         End If
 
                         For j = 1 To vQuarters
@@ -2978,7 +2978,7 @@ Subcontracts_In_records:
               msg = "4-1"
               If Not em_hdr(msg) Then
                 errad(cErrHdr & cOdcTbr)
-                msw_markc(2, 1, 6)
+                msw_markc(2, 1, CLR_BAD)
               End If
 
               i = 5     '*6-я строка таблицы - первая строка с данными
@@ -2997,7 +2997,7 @@ Subcontracts_In_records:
                     errad(cErrRow & CStr(i) & ": " & cOdcTbr)
                   End If
 
-                  errcost = errcost & msw_markc(i, 1, 6)
+                  errcost = errcost & msw_markc(i, 1, CLR_BAD)
 
                   GoTo exit_act
                 End If
@@ -3008,7 +3008,7 @@ Subcontracts_In_records:
 
                   If t <= inst Then    '*inst,номер обьекта, t получаем в строке перед секцией
                     errad(cErrInn & i & ": " & cOdcTbr)
-                    errcost = errcost & msw_markc(i, 1, 6)
+                    errcost = errcost & msw_markc(i, 1, CLR_BAD)
                     GoTo exit_act
                   End If
                   If Not inst < 0 Then
@@ -3027,13 +3027,13 @@ Subcontracts_In_records:
                     dana = msw_dblc(i, 2)
 
                     If dana = -1 Then
-                      errcost = errcost & msw_markc(i, 2, 6)
+                      errcost = errcost & msw_markc(i, 2, CLR_BAD)
                     Else
                       Odr(inst + 1).Total.Total = dana
                       sum_ist = sum_ist + dana
 
                       If Math.Abs(dana - sum_dana) > 0.005 Then
-                        sum_err = sum_err & msw_markc(i, 2, 11)
+                        sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                       End If
                     End If
 
@@ -3041,16 +3041,16 @@ Subcontracts_In_records:
                     value = -1
                     If i <> nrows Then
                       errad(cErrTotE & cOdcTbr)
-                      errcost = errcost & msw_markc(i, 1, 6)
+                      errcost = errcost & msw_markc(i, 1, CLR_BAD)
                     End If
                     '*проверка суммы по выбранному обьекту=total cost category
                     dana = msw_dblc(i, 2)
 
                     If dana = -1 Then
-                      errcost = errcost & msw_markc(i, 2, 6)
+                      errcost = errcost & msw_markc(i, 2, CLR_BAD)
                     Else
                       If Math.Abs(dana - sum_ist) > 0.005 Then
-                        sum_err = sum_err & msw_markc(i, 2, 11)
+                        sum_err = sum_err & msw_markc(i, 2, CLR_SUM)
                       Else
                         If Not inst < 0 Then
                           If Odr(inst + 1).Total.Total = 0 Then
@@ -3068,7 +3068,7 @@ Subcontracts_In_records:
 
                     If inst = -1 Then
                       errad(cErrNoi & cOdcTbr)
-                      msw_markc(i, 3, 6)
+                      msw_markc(i, 3, CLR_BAD)
                       GoTo exit_act
                     End If
                     If x <> "c" Then
@@ -3083,7 +3083,7 @@ Subcontracts_In_records:
 
                         If Math.Abs(dana * t - Odc(nodc).Total) > 0.005 Then
                           errad(cErrItex & CStr(Odc(nodc).n) & ": " & cOdcTbr)
-                          msw_markc(i, 4, 11)
+                          msw_markc(i, 4, CLR_SUM)
                         End If
 
                         For j = 1 To vQuarters
