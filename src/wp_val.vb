@@ -42,10 +42,8 @@ Friend Module wp_val
       Application.Selection.GoToNext(Word.WdGoToItem.wdGoToLine)
       Dim un As String, vx As String
       With Application.Selection
-        ' 15 is wdTable. The selection grows to the whole table, so Tables(1) below is the table
-        ' under the cursor.
-        Dim un1 As Object = CShort(15)
-        .Expand(un1)
+        ' The selection grows to the whole table, so Tables(1) below is the table under the cursor.
+        .Expand(wdTable)
       End With
       ' The lead performer's entry is read from row 1, column 2 of this table and becomes ip(0).
       Table = Application.Selection.Tables(1)
@@ -72,10 +70,8 @@ Friend Module wp_val
         Loop
       End If
       With Application.Selection
-        ' 1 is wdCollapseStart. The expanded table selection is reduced to an insertion point
-        ' before the next lookup.
-        Dim uix As Object = CShort(1)
-        .Collapse(uix)
+        ' The expanded table selection is reduced to an insertion point before the next lookup.
+        .Collapse(wdCollapseStart)
       End With
       '** Проверяем другие исполнители
       If Not msw_find(0, cCps) Then
@@ -89,8 +85,7 @@ Friend Module wp_val
         End If
       End If
       With Application.Selection
-        Dim uix As Object = CShort(1)
-        .Collapse(uix)
+        .Collapse(wdCollapseStart)
       End With
       '** Duration: 33 months
       If Not msw_find(0, cDur) Then
@@ -218,7 +213,6 @@ not_found:
     '*  ТЕХНИЧЕСКАЯ ЧАСТЬ
     '*-----------------------------------------------------------------
     Dim j As Short
-    Dim vnr As Object, vnc As Object
     Dim nx As Short, ncols As Short, nrows As Short, mx As Short, i As Short, str_no As Short, k As Short, subt_no As Short
     Const mxq As Short = 12
     ' m2(0) collects the sum of the Person Days row totals, and m2(1..vQuarters) collects the
@@ -229,11 +223,9 @@ not_found:
     On Error GoTo not_found
     Dim acc As Double, dur As Double
     Dim rowend As String, err As String, x As String, colend As String, et6 As String
-    Dim msg As String
 
     '*--------------------раздел Technical Schedule
-    msg = "Validating tech schedule..."
-    log.println(msg)
+    log.println("Validating tech schedule...")
 
     err = ""
 
@@ -241,30 +233,26 @@ not_found:
       err = cErrSec & msw_unesc(cTech)
     Else
       With Application.Selection
-        ' 2 is wdGoToTable. The cursor moves to the next table after the section heading, and the
-        ' check below confirms it landed inside one.
-        Dim un1 As Object = CShort(2)
-        .GoTo(un1)
+        ' The cursor moves to the next table after the section heading, and the check below
+        ' confirms it landed inside one.
+        .GoTo(wdGoToTable)
       End With
       If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
         err = cErrTbl & msw_unesc(cTech)
       Else
         With Application.Selection
-          Dim un1 As Object = CShort(15)
-          .Expand(un1)
+          .Expand(wdTable)
         End With
         Table = Application.Selection.Tables(1)
 
-        vnc = Table.Columns
-        ncols = vnc.Count
+        ncols = Table.Columns.Count
         ' The expected width is vQuarters + 2, so 11 quarters need 13 columns. A wrong count skips
         ' all cell checks.
         If ncols <> vQuarters + 2 Then
           errad(cErrClms & msw_unesc(cTech))
           GoTo end_row
         End If
-        vnr = Table.Rows
-        nrows = vnr.Count
+        nrows = Table.Rows.Count
         ' At least a header row, one body row and the totals row are required.
         If nrows < 3 Then
           errad(cErrRows & msw_unesc(cTech))
@@ -291,12 +279,8 @@ not_found:
           ' Both "-" and Chr(31), the character Word uses for an optional hyphen, are removed.
           ' Labels then compare equal to cTask, cTechDays and cTechSubtask however they were
           ' hyphenated.
-          msg = "-"
-          Dim bt As String = ""
-          x = utl_replace(x, msg, bt)
-          bt = Chr(31)
-          msg = ""
-          x = utl_replace(x, bt, msg)
+          x = utl_replace(x, "-", "")
+          x = utl_replace(x, Chr(31), "")
           k = Len(cTask)
           '------------------------------------------------------
           '*проверка наличия задач
@@ -420,8 +404,7 @@ not_found:
 
         If str_no Then  '*str_no=-1 - ok
           chk_tech = -1
-          msg = "Technical schedule parsed."
-          log.println(msg)
+          log.println("Technical schedule parsed.")
           Exit Function
         End If
 
@@ -442,8 +425,7 @@ end_row:
     ' vMd(0) = -1 flags the schedule totals as unusable.
     vMd(0) = -1
     chk_tech = 0
-    msg = "Technical schedule contains errors."
-    log.println(msg)
+    log.println("Technical schedule contains errors.")
 
   End Function
 
@@ -456,7 +438,7 @@ end_row:
     ' проверяем Project Personnel
     Dim nrows As Short
     Dim csub As Object = Nothing
-    Dim ab As Object, bc As Object, et As Object
+    Dim ab As Object
     Dim pn2 As Object = Nothing
 
     On Error GoTo not_found
@@ -472,11 +454,9 @@ end_row:
     Dim et1 As Double, pd As Double, ut As Double, et2 As Double
     Dim inst As Short, uh As Short
 
-    Dim msg As String = "Validating personnel commitments..."
-    log.println(msg)
+    log.println("Validating personnel commitments...")
     err = ""
     pn2 = msw_unesc(cPers)
-    Dim bt As String
     If Not msw_find(-1, cPers) Then
       err = cErrSec & pn2
     Else
@@ -521,21 +501,11 @@ end_row:
                 ' Straight quotes and guillemets, whether typed or given as the ANSI codes &HAB
                 ' and &HBB, are stripped so that the category heading can be matched at position
                 ' 1.
-                msg = Chr(34)
-                bt = ""
-                ee = utl_replace(x, msg, bt)
-                bt = "«"
-                msg = ""
-                ee = utl_replace(ee, bt, msg)
-                msg = "»"
-                bt = ""
-                ee = utl_replace(ee, msg, bt)
-                bt = Chr(&HAB)
-                msg = ""
-                ee = utl_replace(ee, bt, msg)
-                msg = Chr(&HBB)
-                bt = ""
-                ee = utl_replace(ee, msg, bt)
+                ee = utl_replace(x, Chr(34), "")
+                ee = utl_replace(ee, "«", "")
+                ee = utl_replace(ee, "»", "")
+                ee = utl_replace(ee, Chr(&HAB), "")
+                ee = utl_replace(ee, Chr(&HBB), "")
 
                 If InStr(1, ee, cPersCat1, CompareMethod.Text) <> 1 Then
                   infad(cWrnCat & "I" & cWrnIn & iname)
@@ -558,17 +528,14 @@ end_row:
                       exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat1))
                     Else
                       With Application.Selection
-                        Dim ui As Object = CShort(15)
-                        .Expand(ui)
+                        .Expand(wdTable)
                       End With
                       Table = Application.Selection.Tables(1)
-                      et = Table.Columns
-                      ncols = et.Count
+                      ncols = Table.Columns.Count
                       If ncols <> 8 Then
                         errad(cErrClms & pn2 & ", " & iname & cErrCat & "I")
                       Else
-                        bc = Table.Rows
-                        nrows = bc.Count
+                        nrows = Table.Rows.Count
                         nc = nrows - 1
                         '*Проверяем правильность заполнения ЗАГОЛОВКА таблицы
                         ssub = msw_txtc(2, 1)
@@ -625,10 +592,8 @@ end_row:
                             ' final check is skipped. "1.1, 2.3" checks 1.1 and then 2.3.
                             uh = InStr(ssub, ",")
                             If uh > 0 Then
-                              bt = Left(ssub, uh - 1)
-                              ab = utl_trimx(bt)
-                              bt = Mid(ssub, uh + 1)
-                              ssub = utl_trimx(bt)
+                              ab = utl_trimx(Left(ssub, uh - 1))
+                              ssub = utl_trimx(Mid(ssub, uh + 1))
 
                               ' The spaces around each code make InStr match whole tokens only, so
                               ' "1" matches " 1 " but not the "1" inside " 1.1 ".
@@ -640,10 +605,8 @@ end_row:
                               Else
                                 uh = InStr(ssub, ",")
                                 If uh > 0 Then
-                                  bt = Left(ssub, uh - 1)
-                                  ab = utl_trimx(bt)
-                                  bt = Mid(ssub, uh + 1)
-                                  ssub = utl_trimx(bt)
+                                  ab = utl_trimx(Left(ssub, uh - 1))
+                                  ssub = utl_trimx(Mid(ssub, uh + 1))
 
                                   If InStr(" 1.1 1.2 1.3 1.4 2.1 2.2 2.3 2.4 3.1 3.2 3.3 3.4 4.1 4.2 4.3 4.4 4.5 4.6 4.7 4.8 4.9 5.1 5.2 1 2 3 4 5 ", " " & ab & " ") = 0 Then
                                     exc_cell(WP_PERS_WPN, inst, "I", ii, 4)
@@ -786,17 +749,14 @@ cat1_end:
                       exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat2))
                     Else
                       With Application.Selection
-                        Dim ui As Object = CShort(15)
-                        .Expand(ui)
+                        .Expand(wdTable)
                       End With
                       Table = Application.Selection.Tables(1)
-                      et = Table.Columns
-                      ncols = et.Count
+                      ncols = Table.Columns.Count
                       If ncols <> 7 Then
                         errad(cErrClms & pn2 & ", " & iname & cErrCat & "II")
                       Else
-                        bc = Table.Rows
-                        nrows = bc.Count
+                        nrows = Table.Rows.Count
                         nc = nrows - 1
                         '*Проверяем правильность заполнения ЗАГОЛОВКА таблицы
                         ssub = msw_txtc(2, 1)
@@ -943,17 +903,14 @@ cat2_end:
                     exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat3))
                   Else
                     With Application.Selection
-                      Dim ui As Object = CShort(15)
-                      .Expand(ui)
+                      .Expand(wdTable)
                     End With
                     Table = Application.Selection.Tables(1)
-                    et = Table.Columns
-                    ncols = et.Count
+                    ncols = Table.Columns.Count
                     If ncols <> 6 Then
                       errad(cErrClms & pn2 & ", " & iname & cErrCat & "III")
                     Else
-                      bc = Table.Rows
-                      nrows = bc.Count
+                      nrows = Table.Rows.Count
                       nc = nrows - 1
                       '*Проверяем правильность заполнения ЗАГОЛОВКА таблицы
                       ssub = msw_txtc(2, 1)
@@ -1098,17 +1055,14 @@ CategoryIV:
                     exc_inst(WP_PERS_NOTC, inst, utl_trimx(cPersCat4))
                   Else
                     With Application.Selection
-                      Dim ui As Object = CShort(15)
-                      .Expand(ui)
+                      .Expand(wdTable)
                     End With
                     Table = Application.Selection.Tables(1)
-                    et = Table.Columns
-                    ncols = et.Count
+                    ncols = Table.Columns.Count
                     If ncols <> 4 And ncols <> 5 Then
                       errad(cErrClms & pn2 & ", " & iname & cErrCat & "IV")
                     Else
-                      bc = Table.Rows
-                      nrows = bc.Count
+                      nrows = Table.Rows.Count
                       nc = nrows - 1
                       '*Проверяем правильность заполнения ЗАГОЛОВКА таблицы
                       ncols = ncols - 4
@@ -1281,8 +1235,7 @@ get_out:
           err = ""
           If pers_ok Then
             chk_pers = -1
-            bt = "Personnel commitments parsed."
-            log.println(bt)
+            log.println("Personnel commitments parsed.")
             Exit Function
           End If
         End If
@@ -1292,8 +1245,7 @@ get_out:
 not_found:
     If err <> "" Then errad(err)
     chk_pers = 0
-    bt = "Personnel commitments contain errors."
-    log.println(bt)
+    log.println("Personnel commitments contain errors.")
 
   End Function
 
@@ -1316,8 +1268,7 @@ not_found:
     Dim ii As Short, row_no As Short
     Dim sub_sum As String, err As String, j_sec As String, x As String, mtext As String
 
-    Dim msg As String = "Validating section: 9. Financial Information"
-    log.println(msg)
+    log.println("Validating section: 9. Financial Information")
 
     '*Проверяем наличие paздела Budget Justification
     err = ""
@@ -1356,10 +1307,7 @@ not_found:
           j_sec = "-" & (inst + 1)
         End If
 
-        Dim tbl_no As Integer = 0
-        msg = cExpTbl & j_sec
-
-        If Not msw_find(tbl_no, msg) Then
+        If Not msw_find(0, cExpTbl & j_sec) Then
           errad(cErrTbn & cExpTbl & j_sec)
         Else
 
@@ -1379,16 +1327,14 @@ not_found:
 
             '*перевод курсора в начало первой ячейки 1-й таблицы
             With Application.Selection
-              Dim un1 As Object = CShort(2)
-              .GoTo(un1)
+              .GoTo(wdGoToTable)
             End With
 
             If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
               errad(cErrTbl & j_sec)
             Else
               With Application.Selection
-                Dim un1 As Object = CShort(15)
-                .Expand(un1)
+                .Expand(wdTable)
               End With
 
               Table = Application.Selection.Tables(1)
@@ -1463,8 +1409,7 @@ not_found:
       Next inst
 
       chk_fin = -1
-      msg = "Financial tables parsed."
-      log.println(msg)
+      log.println("Financial tables parsed.")
 
       Exit Function
     End If
@@ -1472,8 +1417,7 @@ not_found:
 not_found:
     If err <> "" Then errad(err)
     chk_fin = 0
-    msg = "Financial tables contain errors."
-    log.println(msg)
+    log.println("Financial tables contain errors.")
 
   End Function
 
@@ -1569,8 +1513,7 @@ empty_row:
     Dim rowend As String, err As String, sum_err As String
     Dim errcost As Boolean
 
-    Dim msg As String = "Validating procurement tables..."
-    log.println(msg)
+    log.println("Validating procurement tables...")
 
     err = cErr & msw_unesc(cEqm)
 
@@ -1600,15 +1543,13 @@ empty_row:
           sum_err = ""
           With Application.Selection
             'перевод курсора в начало первой ячейки 1-й таблицы
-            Dim un1 As Object = CShort(2)
-            .GoTo(un1)
+            .GoTo(wdGoToTable)
           End With
           If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
             errad(cErrTbl & cEquTbk)
           Else
             With Application.Selection
-              Dim un1 As Object = CShort(15)
-              .Expand(un1)
+              .Expand(wdTable)
             End With
 
             Table = Application.Selection.Tables(1)
@@ -1625,8 +1566,7 @@ empty_row:
               Else
 
                 '*проверяем заголовок  таблицы
-                msg = "2"
-                If Not em_hdr(msg) Then
+                If Not em_hdr("2") Then
                   errad(cErrHdr & cEquTbk)
                   ' A heading mismatch is logged and marked but does not by itself fail the table.
                   msw_markc(2, 1, CLR_BAD)
@@ -1854,15 +1794,13 @@ check_tbr:
 
           With Application.Selection
             'перевод курсора в начало первой ячейки 1-й таблицы
-            Dim un1 As Object = CShort(2)
-            .GoTo(un1)
+            .GoTo(wdGoToTable)
           End With
           If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
             errad(cErrTbl & cEquTbr)
           Else
             With Application.Selection
-              Dim un1 As Object = CShort(15)
-              .Expand(un1)
+              .Expand(wdTable)
             End With
             Table = Application.Selection.Tables(1)
             '*проверка на количество столбцов в таблицах
@@ -1878,8 +1816,7 @@ check_tbr:
               Else
 
                 '*проверяем заголовок  таблицы
-                msg = "2-1"
-                If Not em_hdr(msg) Then
+                If Not em_hdr("2-1") Then
                   errad(cErrHdr & cEquTbr)
                   msw_markc(2, 1, CLR_BAD)
                 End If
@@ -2086,15 +2023,13 @@ materials:
 
           With Application.Selection
             'перевод курсора в начало первой ячейки 1-й таблицы
-            Dim un1 As Object = CShort(2)
-            .GoTo(un1)
+            .GoTo(wdGoToTable)
           End With
           If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
             errad(cErrTbl & cMatTbk)
           Else
             With Application.Selection
-              Dim un1 As Object = CShort(15)
-              .Expand(un1)
+              .Expand(wdTable)
             End With
             Table = Application.Selection.Tables(1)
 
@@ -2111,8 +2046,7 @@ materials:
               Else
 
                 '*проверяем заголовок  таблицы
-                msg = "3"
-                If Not em_hdr(msg) Then
+                If Not em_hdr("3") Then
                   errad(cErrHdr & cMatTbk)
                   msw_markc(2, 1, CLR_BAD)
                 End If
@@ -2304,15 +2238,13 @@ check_mtr:
 
           With Application.Selection
             'перевод курсора в начало первой ячейки 1-й таблицы
-            Dim un1 As Object = CShort(2)
-            .GoTo(un1)
+            .GoTo(wdGoToTable)
           End With
           If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
             errad(cErrTbl & cMatTbr)
           Else
             With Application.Selection
-              Dim un1 As Object = CShort(15)
-              .Expand(un1)
+              .Expand(wdTable)
             End With
             Table = Application.Selection.Tables(1)
 
@@ -2329,8 +2261,7 @@ check_mtr:
               Else
 
                 '*проверяем заголовок  таблицы
-                msg = "3-1"
-                If Not em_hdr(msg) Then
+                If Not em_hdr("3-1") Then
                   errad(cErrHdr & cMatTbr)
                   msw_markc(2, 1, CLR_BAD)
                 End If
@@ -2540,8 +2471,7 @@ report_error:
       ' Success requires all four table flags and Nsi to be non-negative.
       If Tek >= 0 And Ter >= 0 And Tmk >= 0 And Tmr >= 0 And Nsi >= 0 Then
         chk_equ = -1
-        msg = "Procurement tables parsed."
-        log.println(msg)
+        log.println("Procurement tables parsed.")
         Exit Function
       End If
     End If
@@ -2549,8 +2479,7 @@ report_error:
 not_found:
     If err <> "" Then errad(err)
     chk_equ = 0
-    msg = "Procurement tables contain errors."
-    log.println(msg)
+    log.println("Procurement tables contain errors.")
 
   End Function
 
@@ -2574,12 +2503,9 @@ not_found:
     Dim hdr_txt As String = msw_txtc(2, 1)
     Dim xid As String
     Dim id As Short
-    Dim cl As String, ft As String
 
     If (cadr <> "") Then
-      cl = "C"
-      ft = "С"
-      hdr_txt = utl_replace(hdr_txt, cl, ft)
+      hdr_txt = utl_replace(hdr_txt, "C", "С")
     End If
 
     If hdr_txt = "" Then
@@ -2611,31 +2537,25 @@ not_found:
       End If
     End If
     ' Skips the prefix and the one separator character after it.
-    ft = Mid(hdr_txt, id + 2)
-    hdr_txt = utl_trim(ft)
+    hdr_txt = utl_trim(Mid(hdr_txt, id + 2))
     id = Len(cEmh)
     If Left(hdr_txt, id) <> cEmh Then
       GoTo err1
     End If
-    ft = Mid(hdr_txt, id + 1)
-    hdr_txt = utl_trim(ft)
+    hdr_txt = utl_trim(Mid(hdr_txt, id + 1))
     id = Len(prjno)
     If Left(hdr_txt, id) <> prjno Then
       GoTo err1
     End If
     ' The character after the project number must be blank, so a longer number that merely starts
     ' with prjno is rejected.
-    ft = Mid(hdr_txt, id + 1, 1)
-    If utl_trim(ft) <> "" Then
+    If utl_trim(Mid(hdr_txt, id + 1, 1)) <> "" Then
       GoTo err1
     End If
-    ft = Mid(hdr_txt, id + 2)
-    hdr_txt = utl_trimx(ft)
+    hdr_txt = utl_trimx(Mid(hdr_txt, id + 2))
 
-    ' The character in ft is replaced with "X" before the key comparisons below.
-    ft = "Х"
-    cl = "X"
-    hdr_txt = utl_replace(hdr_txt, ft, cl)
+    ' A Cyrillic "Х" is replaced with a Latin "X" before the key comparisons below.
+    hdr_txt = utl_replace(hdr_txt, "Х", "X")
 
     ' A table id with a suffix, such as "2-1", uses the second set of keys.
     If Len(T) > 1 Then
@@ -2647,8 +2567,7 @@ not_found:
       If Left(hdr_txt, id) <> xid Then
         GoTo err1
       End If
-      cl = Mid(hdr_txt, id + 2)
-      hdr_txt = utl_trim(cl)
+      hdr_txt = utl_trim(Mid(hdr_txt, id + 2))
 
       If Left(T, 1) = "2" Then xid = cEqurx Else _
         If Left(T, 1) = "4" Then xid = cOdcrx Else _
@@ -2668,8 +2587,7 @@ not_found:
 
       Else
 
-        cl = Mid(hdr_txt, id + 2)
-        hdr_txt = utl_trim(cl)
+        hdr_txt = utl_trim(Mid(hdr_txt, id + 2))
         If Left(T, 1) = "2" Then xid = cEqurb Else _
             If Left(T, 1) = "4" Then xid = cOdcrb Else _
             xid = cMatrb
@@ -2711,8 +2629,7 @@ err1:
     Dim errcost As String, err As String, sum_err As String
 
     '*Проверяем наличие таблиц выполнения бюджета
-    Dim msg As String = "Validating ODC tables..."
-    log.println(msg)
+    log.println("Validating ODC tables...")
 
     err = cErr & msw_unesc(cOdc)
 
@@ -2735,15 +2652,13 @@ err1:
         sum_err = ""
         With Application.Selection
           'перевод курсора в начало первой ячейки 1-й таблицы
-          Dim un1 As Object = CShort(2)
-          .GoTo(un1)
+          .GoTo(wdGoToTable)
         End With
         If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
           errad(cErrTbl & cOdcTbk)
         Else
           With Application.Selection
-            Dim un1 As Object = CShort(15)
-            .Expand(un1)
+            .Expand(wdTable)
           End With
           Table = Application.Selection.Tables(1)
           '*проверка на количество столбцов в таблицах
@@ -2757,8 +2672,7 @@ err1:
               errad(cErrRows & cOdcTbk)
             Else
               '*проверяем заголовок  таблицы
-              msg = "4"
-              If Not em_hdr(msg) Then
+              If Not em_hdr("4") Then
                 errad(cErrHdr & cOdcTbk)
                 msw_markc(2, 1, CLR_BAD)
               End If
@@ -2953,15 +2867,13 @@ Subcontracts_In_records:
         sum_err = ""
         With Application.Selection
           'перевод курсора в начало первой ячейки 1-й таблицы
-          Dim un1 As Object = CShort(2)
-          .GoTo(un1)
+          .GoTo(wdGoToTable)
         End With
         If Not Application.Selection.Information(Word.WdInformation.wdWithInTable) Then
           errad(cErrTbl & cOdcTbr)
         Else
           With Application.Selection
-            Dim un1 As Object = CShort(15)
-            .Expand(un1)
+            .Expand(wdTable)
           End With
           Table = Application.Selection.Tables(1)
           '*проверка на количество столбцов в таблицах
@@ -2975,8 +2887,7 @@ Subcontracts_In_records:
               errad(cErrRows & cOdcTbr)
             Else
               '*проверяем заголовок  таблицы
-              msg = "4-1"
-              If Not em_hdr(msg) Then
+              If Not em_hdr("4-1") Then
                 errad(cErrHdr & cOdcTbr)
                 msw_markc(2, 1, CLR_BAD)
               End If
@@ -3159,8 +3070,7 @@ odc_done:
     If Tdk >= 0 And Tdr >= 0 Then
       Ndi = nodc
       chk_odc = -1
-      msg = "ODC tables parsed."
-      log.println(msg)
+      log.println("ODC tables parsed.")
       Exit Function
     End If
 
@@ -3168,8 +3078,7 @@ not_found:
     If err <> "" Then errad(err)
     Erase Odc
     chk_odc = 0
-    msg = "ODC tables contain errors."
-    log.println(msg)
+    log.println("ODC tables contain errors.")
 
   End Function
 
