@@ -763,8 +763,6 @@ Module wp_const
     ''' runs.
     ''' </summary>
     Public Sub init_const(ByVal r As Boolean)
-        Dim eqmaText As Object
-
         log.println("Initializing constants...")
         ' r = True selects Russian and False selects English.
         If r Then
@@ -1108,7 +1106,7 @@ Module wp_const
             cPersOrg = cPersOrgE
             cExp = cExpE
             cEqm = cEqmE
-            cEqma = CStr(eqmaText)
+            cEqma = ""
             cEqu = cEquE
             cMat = cMatE
             cItems = cItemsE

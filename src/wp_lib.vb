@@ -1,7 +1,7 @@
 Module wp_lib
     Public Structure eqm
         Public Total As Double
-        Public Year_Renamed As Short
+        Public Year As Short
         Public z As Short
         Public x As Short
     End Structure
@@ -240,19 +240,10 @@ Module wp_lib
         Next
         ' Sem and Odc are left empty and must be reallocated before their elements are used.
         Erase Sem
-        Dim tot As Totals, exp As Expend
         For i = -1 To maxInst
-            vXoh.SetValue(0, i + 1)
-            ' Totals and Expend are structures, so each element is copied, reset and written back.
-            ' Resetting only the local copy would leave the array unchanged.
-            tot = vXtot(i + 1)
-            init_tot(tot)
-            vXtot(i + 1) = tot
-            exp = vXtbl(i + 1)
-            init_exp(exp)
-            vXtbl(i + 1) = exp
-            exp = Nothing
-            tot = Nothing
+            vXoh(i + 1) = 0
+            init_tot(vXtot(i + 1))
+            init_exp(vXtbl(i + 1))
         Next
         Erase Odc
     End Sub
@@ -347,7 +338,7 @@ Module wp_lib
         ' so ch = -1, while c = 7 gives 3 + 3 = 6, so ch = 0. In even columns any positive grant
         ' category value is marked as not allowed.
         Dim ch As Short = Int(c / 2)
-        ch = CType(ch + ch, Short)
+        ch = ch + ch
         If ch = c Then ch = -1 Else ch = 0
         Dim cj As Short = 0
         ' Only the last column, 2 * vYears + 6, may carry the row 26 amount; with vYears = 3 that
@@ -357,7 +348,7 @@ Module wp_lib
         Dim s1 As Object, s2 As Object
         ' Sum restarts for each group, while Xacc collects the group totals (rows 8, 12, 13, 14,
         ' 21, 25 and, in the last column, 26) to check them against row 27.
-        s1 = "" : s2 = "" : Xacc = CShort(0) : Sum = CShort(0)
+        s1 = "" : s2 = "" : Xacc = 0 : Sum = 0
         v = msw_dblc(4, c)
         If v < 0 Then
             s1 = msw_markc(4, c, CLR_BAD)
@@ -408,7 +399,7 @@ Module wp_lib
             Xacc = Xacc + v
             If Math.Abs(v - Sum) > 0.005 Then s2 = msw_markc(8, c, CLR_SUM)
         End If
-        Sum = CShort(0)
+        Sum = 0
 
         v = msw_dblc(10, c)
         If v < 0 Then
@@ -449,7 +440,7 @@ Module wp_lib
             Xacc = Xacc + v
         End If
 
-        Sum = CShort(0)
+        Sum = 0
 
         v = msw_dblc(16, c)
         If v < 0 Then
@@ -494,7 +485,7 @@ Module wp_lib
             Xacc = Xacc + v
             If Math.Abs(v - Sum) > 0.005 Then s2 = s2 + msw_markc(21, c, CLR_SUM)
         End If
-        Sum = CShort(0)
+        Sum = 0
 
         v = msw_dblc(23, c)
         If v < 0 Then
@@ -545,7 +536,7 @@ Module wp_lib
             p.Total = v
         End If
 
-        If s1 = "" And s2 = "" Then Return CType(-1, Short)
+        If s1 = "" And s2 = "" Then Return -1
 ' An error during the reads also lands here, so whatever was collected so far is still appended
 ' and 0 is returned.
 L0:     x1 = x1 + s1
@@ -566,12 +557,12 @@ L0:     x1 = x1 + s1
         slen = Len(s)
         ' q is reallocated before the empty check, so an empty string still leaves the caller an
         ' all-False array of maxQtr + 1 slots; index 0 is never set.
-        ReDim q(CType(maxQtr, Integer))
+        ReDim q(maxQtr)
         If slen = 0 Then
-            Return CShort(-1)
+            Return -1
         End If
         For j = 1 To maxQtr
-            q(CType(j, Integer)) = False
+            q(j) = False
         Next j
         Dim i As Short, j1 As Short, cnt As Short
         i = 1 : cnt = 0
@@ -595,22 +586,22 @@ L0:     x1 = x1 + s1
                 For j = j1 To t
                     ' A quarter already covered by an earlier range or entry makes the whole
                     ' string invalid.
-                    If q(CType(j, Integer)) = True Then GoTo L1
-                    q(CType(j, Integer)) = True
+                    If q(j) = True Then GoTo L1
+                    q(j) = True
                 Next j
-                cnt = CType(t - j1 + 1 + cnt, Short)
+                cnt = t - j1 + 1 + cnt
             Else
                 X1 = Mid$(s, i, j1 - i)
                 i = j1 + 1
                 j1 = Trim(X1)
                 If j1 > vQuarters Or j1 = 0 Then GoTo L1
-                If q(CType(j1, Integer)) = True Then GoTo L1
-                q(CType(j1, Integer)) = True
-                cnt = CType(cnt + 1, Short)
+                If q(j1) = True Then GoTo L1
+                q(j1) = True
+                cnt = cnt + 1
             End If
         Loop
         Return cnt
-L1:     Return CType(-1, Short)
+L1:     Return -1
     End Function
 
     Public Function get_eei(ByRef i As Short, ByRef x1 As String, ByRef x2 As String, ByRef itm As Item) As Short
@@ -654,7 +645,7 @@ L1:     Return CType(-1, Short)
         If cnt < 0 Then d = d + msw_markc(i, 4, CLR_BAD) : f = 0
         x1 = x1 + d : x2 = x2 + s
         ' A positive return is the number of quarters covered; 0 means the row had a fatal mark.
-        If f <> 0 Then Return CType(cnt, Short)
+        If f <> 0 Then Return cnt
         Return 0
     End Function
 
@@ -697,7 +688,7 @@ L1:     Return CType(-1, Short)
         cnt = get_qts(sx, itm.Qtr)
         If cnt < 0 Then d = d + msw_markc(i, 4, CLR_BAD) : f = 0
         x1 = x1 + d : x2 = x2 + s
-        If f <> 0 Then Return CType(cnt, Short)
+        If f <> 0 Then Return cnt
 L0:     Return 0
     End Function
 
@@ -706,7 +697,7 @@ L0:     Return 0
         '*
         '* output:     Function = -1 if no errors are detected, and 0 otherwise
         log.println("Man-days: checking inter-table consistency...")
-        Dim ErrCnt As Short, X As Double, u As Double, i As Short, cell As String
+        Dim ErrCnt As Short, X As Double, i As Short
         ErrCnt = errs.Count
         If erfl(2) Then
             X = 0.0
@@ -727,7 +718,7 @@ L0:     Return 0
         '*
         '* output:     Function = -1 if no errors are detected, and 0 otherwise
         log.println("Grants: checking inter-table consistency...")
-        Dim ErrCnt As Short, X As Double, y As Double, u As Double, i As Short, debt As String
+        Dim ErrCnt As Short, X As Double, i As Short, debt As String
         ErrCnt = errs.Count
         If erfl(2) Then
             X = 0.0
@@ -764,7 +755,7 @@ L0:     Return 0
         '*
         '* output:     Function = -1 if no errors are detected, and 0 otherwise
         Dim ErrCnt As Short, debt As String, debt2 As String
-        Dim s As Short, j As Short, k As Short
+        Dim j As Short, k As Short
         log.println("Funds: checking inter-table consistency...")
         Dim prinst As Profile, pDRAVANOR As Profile
         ErrCnt = errs.Count
@@ -920,7 +911,7 @@ L0:     Return 0
         '*
         '* output:     Function = -1 if no errors are detected, and 0 otherwise
         Dim ErrCnt As Short, debt As String, debt1 As String, debt2 As String
-        Dim s As Short, j As Short, k As Short
+        Dim s As Short, j As Short
         log.println("Equipment and materials: checking inter-table consistency...")
         ErrCnt = errs.Count
         ' Runs only when both erfl(3) and erfl(4) are set. Ser, Smr and Cer are compared with part
@@ -986,9 +977,9 @@ L0:     Return 0
             ' reported with its value.
             If ptype = "2" Then
                 u = vXoh(0)
-                If u > 0 Then exc_str(WP_ISTC_PDGOH, CType(u, String))
+                If u > 0 Then exc_str(WP_ISTC_PDGOH, u)
                 X = vXtbl(0).Total.inst.Equ.Total + vXtbl(0).Total.DRAVANOR.Equ.Total
-                If X > 0 Then exc_str(WP_ISTC_PDGEQ, CType(X, String))
+                If X > 0 Then exc_str(WP_ISTC_PDGEQ, X)
             Else
                 X = vXtbl(0).Total.inst.Equ.Total + vXtbl(0).Total.DRAVANOR.Equ.Total
                 y = vXtbl(0).Total.inst.Trav.Total + vXtbl(0).Total.DRAVANOR.Trav.Total
@@ -1030,7 +1021,7 @@ L0:     Return 0
                 If vGp = 0.0 Then
                     exc_strstr(WP_ISTC_GRLO, "", "")
                 ElseIf vGp * 2 < vFp - vFm Then
-                    exc_strstr(WP_ISTC_GRLO, CType(vGp, String), CType(vFp - vFm, String))
+                    exc_strstr(WP_ISTC_GRLO, vGp, vFp - vFm)
                 End If
             End If
             ' Travel across both parts may not exceed 15% of vFp - vFm.
@@ -1069,7 +1060,7 @@ L0:     Return 0
         End If
         ' Both comparisons are Booleans, and True converts to -1 as Short, so the result follows
         ' the -1 / 0 convention of the other checks.
-        Return CType((m = wrns.Count) And (j = errs.Count), Short)
+        Return (m = wrns.Count) And (j = errs.Count)
     End Function
 
     ''' <summary>
@@ -1403,7 +1394,7 @@ L0:     itm.Qty = msw_dblc(i, 5)
         cnt = get_qts(sx, itm.Qtr)
         If cnt < 0 Then d = d + msw_markc(i, 4, CLR_BAD) : f = 0
         x1 = x1 + d : x2 = x2 + s
-        If f <> 0 Then Return CType(cnt, Short)
+        If f <> 0 Then Return cnt
 L1:     Return 0
     End Function
 
@@ -1412,7 +1403,7 @@ L1:     Return 0
         '*
         '*   output:     Function = -1 if no errors are detected, and 0 otherwise
         Dim ErrCnt As Short, debt As String, debt1 As String, debt2 As String
-        Dim s As Short, j As Short, k As Short
+        Dim s As Short, j As Short
         log.println("Other direct costs: checking inter-table consistency...")
         ErrCnt = errs.Count
         ' Runs only when erfl(3) and erfl(5) are set. Odr is compared with part (1) and Odk with

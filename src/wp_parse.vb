@@ -2,13 +2,10 @@ Module wp_parse
 
     Public Function parse() As Boolean
         On Error GoTo L1
-        Dim msg As String
 
         ' Each heading check reads the next line down, so the cursor must start at the top of the
         ' document.
         ms_word.Application.Selection.HomeKey(Unit:=wdStory)
-
-        msg = ""
 
         If Not parse_hd(WP_FMT_AI, h_a1) Then Exit Function
         If Not parse_hd(WP_FMT_WP, h_wp) Then GoTo L1
@@ -21,8 +18,6 @@ L1:
     End Function
 
     Public Function parse_hd(ByVal x_no As Short, ByVal i As Short) As Boolean
-        Dim u As Short
-
         Dim tx1, tx2 As String
 
         ' ru comes from parse_fn's -we or -wr suffix and picks the language row of expected
