@@ -150,8 +150,6 @@ warn:
             wrns.Add("Unrecognized exception #" & n)
         End If
 
-shut:
-
     End Sub
 
     '''''''''''''''''''''''''''''''''''''
@@ -375,9 +373,6 @@ warn:
             errs.Add("Unrecognized exception #" & n & " - " & s)
         End If
 
-
-shut:
-
     End Sub
 
     '''''''''''''''''''''''''''''''''''''
@@ -450,8 +445,6 @@ warn:
         Else
             errs.Add("Unrecognized exception #" & n & " - " & T)
         End If
-
-shut:
 
     End Sub
 

@@ -597,7 +597,7 @@ end_row:
 
                               ' The spaces around each code make InStr match whole tokens only, so
                               ' "1" matches " 1 " but not the "1" inside " 1.1 ".
-                              If InStr(" 1.1 1.2 1.3 1.4 2.1 2.2 2.3 2.4 3.1 3.2 3.3 3.4 4.1 4.2 4.3 4.4 4.5 4.6 4.7 4.8 4.9 5.1 5.2 1 2 3 4 5 ", " " & ab & " ") = 0 Then
+                              If InStr(wpnx, " " & ab & " ") = 0 Then
                                 exc_cell(WP_PERS_WPN, inst, "I", ii, 4)
                                 row_err = row_err & msw_markc(ii, 4, CLR_BAD)
                                 str_no = 0
@@ -608,7 +608,7 @@ end_row:
                                   ab = utl_trimx(Left(ssub, uh - 1))
                                   ssub = utl_trimx(Mid(ssub, uh + 1))
 
-                                  If InStr(" 1.1 1.2 1.3 1.4 2.1 2.2 2.3 2.4 3.1 3.2 3.3 3.4 4.1 4.2 4.3 4.4 4.5 4.6 4.7 4.8 4.9 5.1 5.2 1 2 3 4 5 ", " " & ab & " ") = 0 Then
+                                  If InStr(wpnx, " " & ab & " ") = 0 Then
                                     exc_cell(WP_PERS_WPN, inst, "I", ii, 4)
                                     row_err = row_err & msw_markc(ii, 4, CLR_BAD)
                                     str_no = 0
@@ -621,7 +621,7 @@ end_row:
                             ' This check is also reached when the cell had no comma, so a single
                             ' code is validated here.
                             If uh >= 0 Then
-                              If InStr(" 1.1 1.2 1.3 1.4 2.1 2.2 2.3 2.4 3.1 3.2 3.3 3.4 4.1 4.2 4.3 4.4 4.5 4.6 4.7 4.8 4.9 5.1 5.2 1 2 3 4 5 ", " " & ssub & " ") = 0 Then
+                              If InStr(wpnx, " " & ssub & " ") = 0 Then
                                 exc_cell(WP_PERS_WPN, inst, "I", ii, 4)
                                 row_err = row_err & msw_markc(ii, 4, CLR_BAD)
                                 str_no = 0
@@ -1486,8 +1486,6 @@ not_found:
         End If
       End If
     End If
-
-end_row:
 
     Exit Function
 empty_row:
