@@ -1,20 +1,20 @@
 Module w32_file
 
-    Public Function getFileOpen(ByRef path As Object, ByRef file As Object, ByVal filter_Renamed As Object, ByRef ext As Object, ByRef title As Object) As String
+    Public Function getFileOpen(ByRef path As Object, ByRef file As Object, ByVal filter As Object, ByRef ext As Object, ByRef title As Object) As String
         Dim result As String
         Dim a As Object
         Dim s As Object
 
         Dim f1 As String = file + Space(255 - Len(file)) + Chr(0)
 
-        Dim i As Object = InStr(CType(filter_Renamed, String), "|")
+        Dim i As Object = InStr(filter, "|")
 
         Do While i > 0
-            filter_Renamed = Trim(Left(CType(filter_Renamed, String), i - 1)) & Chr(0) & Trim(Mid(CType(filter_Renamed, String), i + 1))
-            i = InStr(CType(filter_Renamed, String), "|")
+            filter = Trim(Left(filter, i - 1)) & Chr(0) & Trim(Mid(filter, i + 1))
+            i = InStr(filter, "|")
         Loop
 
-        filter_Renamed = filter_Renamed + New String(Chr(0), 2)
+        filter = filter + New String(Chr(0), 2)
         If title = "" Then title = "Open file"
         title = title + Chr(0)
         ext = ext + Chr(0)
@@ -24,7 +24,7 @@ Module w32_file
 
         fs.lStructSize = Len(fs)
         fs.hwndOwner = 0
-        fs.lpstrFilter = filter_Renamed
+        fs.lpstrFilter = filter
         fs.nFilterIndex = 1
         fs.lpstrTitle = title
         fs.lpstrFile = f1
@@ -117,21 +117,21 @@ Module w32_file
     Dim fs As OPENFILENAME
 
 
-    Public Function getFileSave(ByRef path As Object, ByRef file As Object, ByVal filter_Renamed As Object, ByRef ext As Object, ByRef title As Object) As String
+    Public Function getFileSave(ByRef path As Object, ByRef file As Object, ByVal filter As Object, ByRef ext As Object, ByRef title As Object) As String
         Dim result As String
         Dim a As Object
         Dim s As Object
 
         Dim f1 As String = file + Space(255 - Len(file)) + Chr(0)
 
-        Dim i As Object = InStr(CType(filter_Renamed, String), "|")
+        Dim i As Object = InStr(filter, "|")
 
         Do While i > 0
-            filter_Renamed = Trim(Left(CType(filter_Renamed, String), i - 1)) & Chr(0) & Trim(Mid(CType(filter_Renamed, String), i + 1))
-            i = InStr(CType(filter_Renamed, String), "|")
+            filter = Trim(Left(filter, i - 1)) & Chr(0) & Trim(Mid(filter, i + 1))
+            i = InStr(filter, "|")
         Loop
 
-        filter_Renamed = filter_Renamed + New String(Chr(0), 2)
+        filter = filter + New String(Chr(0), 2)
         If title = "" Then title = "Save file"
         title = title + Chr(0)
         ext = ext + Chr(0)
@@ -141,7 +141,7 @@ Module w32_file
 
         fs.lStructSize = Len(fs)
         fs.hwndOwner = 0
-        fs.lpstrFilter = filter_Renamed
+        fs.lpstrFilter = filter
         fs.nFilterIndex = 1
         fs.lpstrTitle = title
         fs.lpstrFile = f1
