@@ -23,7 +23,7 @@ Public Class CheckTests
         Assert.Equal({"Table contains errors: 7. Technical Schedule", "Incorrect values in cells row (TOTAL) column (Total)"}, File.ReadAllLines(err))
         Assert.Equal("WP Validator 2.2.1" & vbLf & "Validation completed" & vbLf & "Errors listed in file " & err & vbLf & "No warnings", u.Seen(0).Split(vbLf).Take(4).Aggregate(Function(a, b) a & vbLf & b))
         Assert.StartsWith("\", err)
-        Assert.Equal(11, WorkPlan.Shade("7.^wTechnical^wSchedule", 6, 13))
+        Assert.Equal(CLR_SUM, WorkPlan.Shade("7.^wTechnical^wSchedule", 6, 13))
     End Sub
 
     <Fact>
@@ -34,7 +34,7 @@ Public Class CheckTests
         WorkPlan.Check(l)
         Assert.Equal("", errs.Text)
         Assert.Equal("8. Personnel Commitments, Leading Institution, Category I: Daily rate greater than $35 in cell row (Name A) column (Rate)", wrns.Text)
-        Assert.Equal(7, WorkPlan.Shade(cPersCat1, 2, 6))
+        Assert.Equal(CLR_INF, WorkPlan.Shade(cPersCat1, 2, 6))
     End Sub
 
     <Fact>
@@ -44,7 +44,7 @@ Public Class CheckTests
         WorkPlan.Check(l)
         Assert.Equal("Table contains errors: Estimated Aggregated Expenditures by Leading Institution" & vbLf &
             "Incorrect values in cells row (Row 8) column (Y1 (2)) row (Row 4) column (Total (2))", errs.Text)
-        Assert.Equal(11, WorkPlan.Shade("TABLE^w1-1", 8, 7))
+        Assert.Equal(CLR_SUM, WorkPlan.Shade("TABLE^w1-1", 8, 7))
     End Sub
 
     <Fact>
@@ -53,7 +53,7 @@ Public Class CheckTests
         WorkPlan.Change(l, "|1|X|Spectrometer|1-2|1|3000|3000", "|1|X|Spectrometer|1-2|1|2900|3000")
         WorkPlan.Check(l)
         Assert.Equal("Table contains errors: TABLE 2" & vbLf & "Incorrect values in cells row (1) column (Total)", errs.Text)
-        Assert.Equal(11, WorkPlan.Shade("TABLE 2", 7, 7))
+        Assert.Equal(CLR_SUM, WorkPlan.Shade("TABLE 2", 7, 7))
     End Sub
 
     <Fact>

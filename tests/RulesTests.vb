@@ -105,10 +105,10 @@ Public Class RulesTests
         Assert.Equal({"a", "<error>"}, {msw_txtc(1, 1), msw_txtc(4, 1)})
         Assert.Equal({1234.5, 1234.5, 12345, 0, -1}, {msw_dblc(2, 1), msw_dblc(2, 2), msw_dblc(3, 1), msw_dblc(3, 2), msw_dblc(1, 1)})
         Assert.Equal({42, -1}, {msw_intc(2, 3), msw_intc(2, 1)})
-        Assert.Equal(" row (1 234,50) column (c)", msw_markc(2, 3, 6))
+        Assert.Equal(" row (1 234,50) column (c)", msw_markc(2, 3, CLR_BAD))
         Assert.Equal(6, ms_word.Application.Selection.Cells.Shading.BackgroundPatternColorIndex)
         init_const(False) : exc_init(0)
-        Assert.Equal(" row (1 234,50) column (a)", exc_cell(20714, -1, "", 2, 1))
+        Assert.Equal(" row (1 234,50) column (a)", exc_cell(WP_TECH_DAYSFLOAT, -1, "", 2, 1))
         msw_close()
         Assert.Null(ms_word.Application)
     End Sub
